@@ -1,0 +1,88 @@
+using System;
+using SyreRio.Common.Log4Net;
+using System.Xml;
+
+namespace DorroVia.Common.InfrastructureServices.Helpers.Xml
+{
+	public static class FieldExtractor
+	{
+		private static class GenericHelper<T>
+		{
+			/// <summary>
+			/// Returns default(T) when the element is null, the attribute is missing, the attribute
+			/// is empty, or the conversion fails. Only a missing attribute logs a warning, and a
+			/// failed conversion logs Fatal.
+			/// </summary>
+			public static T ExtractField(XmlElement value, string fieldName, ILog validLogger)
+			{
+				var returnedValue = default(T);
+				if (value != null)
+				{
+					XmlAttribute attribute = value.GetAttributeNode(fieldName);
+					if (attribute == null)
+					{
+						validLogger.WarnFormat("Field {0} Missing For Element {1}", fieldName, value.Name);
+					}
+					else if (attribute.Value.Length > 0)
+					{
+						// NOTE! Started Getting Exceptions Trying Direct Conversions From Strings To T (ie GenericHelper<DateTime?> Wouldn't Know
+						//       How To Handle Conversion Directly) ~~ One Workaround Would Be To SetAttribute Fields Directly To Their Right Types,
+						//       But Instead Of Changing Turning Generic Back Into A What Is Functionally Alot Of Redundant Code, We'll Perform Some
+						//       Simple Type Logic On Top Of The Generic To To ensure Supported Conversions
+						Type effectiveType = typeof(T);
+						// Convert.ChangeType cannot target Nullable<T>, so the underlying type is
+						// used instead; for int? that is int.
+						if (effectiveType.IsGenericType)
+						{
+							effectiveType = effectiveType.GetGenericArguments()[0];
+						}
+
+						try
+						{
+							// The conversion uses the current culture, so decimals and dates are
+							// parsed according to the machine's locale.
+							returnedValue = (T)Convert.ChangeType(attribute.Value, effectiveType);
+						}
+						catch ( Exception ex )
+						{
+							validLogger.Fatal( ex );
+						}
+					}
+				}
+				return returnedValue;
+			}
+		}
+
+		/// <summary>
+		/// This name hides System.String inside this class, so other members here cannot refer to
+		/// that type by its short name.
+		/// </summary>
+		public static string String(XmlElement value, string fieldName, ILog validLogger)
+		{
+			return GenericHelper<string>.ExtractField(value, fieldName, validLogger);
+		}
+
+		public static DateTime? NullableDateTime(XmlElement value, string fieldName, ILog validLogger)
+		{
+			return GenericHelper<DateTime?>.ExtractField(value, fieldName, validLogger);
+		}
+
+		public static int? NullableInt(XmlElement value, string fieldName, ILog validLogger)
+		{
+			return GenericHelper<int?>.ExtractField(value, fieldName, validLogger);
+		}
+
+		public static decimal? NullableDecimal(XmlElement value, string fieldName, ILog validLogger)
+		{
+			return GenericHelper<decimal?>.ExtractField(value, fieldName, validLogger);
+		}
+
+		/// <summary>
+		/// A missing or bad value gives 0, which cannot be told apart from a real 0.
+		/// </summary>
+		public static int Int(XmlElement value, string fieldName, ILog validLogger)
+		{
+			return GenericHelper<int>.ExtractField(value, fieldName, validLogger);
+		}
+	}
+}

@@ -1,0 +1,65 @@
+Option Strict On
+
+''' <summary>
+''' One employee's login. The password starts as "" rather than Nothing.
+''' </summary>
+Friend Class clsAlohaLogin
+    Inherits Object
+
+    Private intCOMEmployeeID As Integer
+    Private intCOMEmployeeJobCode As Integer
+    Private strCOMEmployeeLoginPassword As String = ""
+
+    Public Property COMEmployeeID() As Integer
+        Get
+            COMEmployeeID = intCOMEmployeeID
+        End Get
+        Set(ByVal Value As Integer)
+            intCOMEmployeeID = Value
+        End Set
+    End Property
+
+    Public Property COMEmployeeJobCode() As Integer
+        Get
+            COMEmployeeJobCode = intCOMEmployeeJobCode
+        End Get
+        Set(ByVal Value As Integer)
+            intCOMEmployeeJobCode = Value
+        End Set
+    End Property
+
+    Public Property COMEmployeeLoginPassword() As String
+        Get
+            COMEmployeeLoginPassword = strCOMEmployeeLoginPassword
+        End Get
+        Set(ByVal Value As String)
+            strCOMEmployeeLoginPassword = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Returns False when there is no depot, no employee with this id, or any COM error. On Error
+    ''' Resume Next swallows failures, so a failed lookup reads the same as "not clocked in".
+    ''' </summary>
+    Public ReadOnly Property ClockedIn() As Boolean
+        Get
+            Dim objEmp As IberLib53.IberObject
+            Dim B As IberLib53.IberEnum
+            ClockedIn = False
+            If alohaDepot Is Nothing Then
+                Exit Property
+            End If
+            On Error Resume Next
+            ' 500 is the employee object type, the same value as INTERNAL_EMPLOYEES.
+            B = alohaDepot.FindObjectFromId(500, intCOMEmployeeID)
+            If B Is Nothing Then Exit Property
+            objEmp = B.First
+            If objEmp Is Nothing Then Exit Property
+            ' GetBoolVal returns a number; any nonzero value counts as clocked in.
+            ClockedIn = (objEmp.GetBoolVal("CLOCKED_IN") <> 0)
+            objEmp = Nothing
+            B = Nothing
+            Err.Clear()
+        End Get
+    End Property
+End Class

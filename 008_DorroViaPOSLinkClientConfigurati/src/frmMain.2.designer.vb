@@ -1,0 +1,82 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+#Region "Windows Form Designer generated code "
+
+	Friend WithEvents _SSTab1_TabPage_Dinerware As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+	Friend WithEvents Label44 As System.Windows.Forms.Label
+	Friend WithEvents clbDinerwareScreenCats As System.Windows.Forms.CheckedListBox
+	Friend WithEvents cbDinerwareCashTender As System.Windows.Forms.ComboBox
+	Friend WithEvents cbDinerwareOnlineTender As System.Windows.Forms.ComboBox
+	Friend WithEvents cbDinerwareMenuItem As System.Windows.Forms.ComboBox
+	Friend WithEvents cbDinerwareUsers As System.Windows.Forms.ComboBox
+    Public WithEvents Label51 As System.Windows.Forms.Label
+    Public WithEvents txtDinerwareCashTenderID As System.Windows.Forms.TextBox
+    Public WithEvents txtDinerwareExternalPaymentTenderID As System.Windows.Forms.TextBox
+    Public WithEvents txtDinerwareMessageMenuItemID As System.Windows.Forms.TextBox
+    Public WithEvents txtDinerwareSysUser As System.Windows.Forms.TextBox
+    Public WithEvents Label50 As System.Windows.Forms.Label
+    Public WithEvents Label47 As System.Windows.Forms.Label
+    Public WithEvents Label46 As System.Windows.Forms.Label
+    Public WithEvents _SSTab1_TabPage_Aloha As System.Windows.Forms.TabPage
+    Friend WithEvents chkReadDebout As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAlohaAddDelDataToCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents chkAlohaPizzaMode As System.Windows.Forms.CheckBox
+    Friend WithEvents btnKillAloha As System.Windows.Forms.Button
+    Friend WithEvents chkAlohaUsePivotSeat As System.Windows.Forms.CheckBox
+    Public WithEvents Label55 As System.Windows.Forms.Label
+    Public WithEvents txtIntTermID As System.Windows.Forms.TextBox
+    Public WithEvents txtAlohaLoginPassword As System.Windows.Forms.TextBox
+    Public WithEvents txtEmpID As System.Windows.Forms.TextBox
+    Public WithEvents txtTermID As System.Windows.Forms.TextBox
+    Public WithEvents txtQueueID As System.Windows.Forms.TextBox
+    Public WithEvents txtDelPtrID As System.Windows.Forms.TextBox
+    Public WithEvents txtMsgPtrID As System.Windows.Forms.TextBox
+    Public WithEvents txtContactMenuItemID As System.Windows.Forms.TextBox
+    Public WithEvents txtPayApproveTimeout As System.Windows.Forms.TextBox
+    Public WithEvents txtJobCode As System.Windows.Forms.TextBox
+    Public WithEvents txtOpenMenuItemID As System.Windows.Forms.TextBox
+    Public WithEvents txtCustFormPrinter As System.Windows.Forms.TextBox
+    Public WithEvents txtDefaultTableID As System.Windows.Forms.TextBox
+    Public WithEvents txtMgrID As System.Windows.Forms.TextBox
+    Public WithEvents txtVoidReasonID As System.Windows.Forms.TextBox
+    Public WithEvents Label54 As System.Windows.Forms.Label
+    Friend WithEvents chkAlohaPrintChkOnOrder As System.Windows.Forms.CheckBox
+    Friend WithEvents Label45 As System.Windows.Forms.Label
+    Friend WithEvents rbAlohaTS As System.Windows.Forms.RadioButton
+    Friend WithEvents rbAlohaQS As System.Windows.Forms.RadioButton
+    Public WithEvents chkEFreqEnabled As System.Windows.Forms.CheckBox
+    Public WithEvents chkAddContactLast As System.Windows.Forms.CheckBox
+    Public WithEvents Frame2 As System.Windows.Forms.GroupBox
+    Public WithEvents txtMaxAgeDays As System.Windows.Forms.TextBox
+    Public WithEvents txtCustomChitPrinterList As System.Windows.Forms.TextBox
+    Public WithEvents txtCustomChit As System.Windows.Forms.TextBox
+    Public WithEvents Label39 As System.Windows.Forms.Label
+    Public WithEvents Label38 As System.Windows.Forms.Label
+    Public WithEvents Label37 As System.Windows.Forms.Label
+    Public WithEvents Frame1 As System.Windows.Forms.GroupBox
+    Public WithEvents txtExtOrderItemID As System.Windows.Forms.TextBox
+    Public WithEvents txtExtOrderIDPrefix As System.Windows.Forms.TextBox
+    Public WithEvents Label36 As System.Windows.Forms.Label
+    Public WithEvents Label35 As System.Windows.Forms.Label
+    Public WithEvents chkAddExtOrderID As System.Windows.Forms.CheckBox
+    Public WithEvents chkCustForm As System.Windows.Forms.CheckBox
+    Public WithEvents Label8 As System.Windows.Forms.Label
+    Public WithEvents Label3 As System.Windows.Forms.Label
+    Public WithEvents Label4 As System.Windows.Forms.Label
+    Public WithEvents Label6 As System.Windows.Forms.Label
+    Public WithEvents Label7 As System.Windows.Forms.Label
+    Public WithEvents Label9 As System.Windows.Forms.Label
+    Public WithEvents Label10 As System.Windows.Forms.Label
+    Public WithEvents Label16 As System.Windows.Forms.Label
+    Public WithEvents Label19 As System.Windows.Forms.Label
+    Public WithEvents Label20 As System.Windows.Forms.Label
+    Public WithEvents lblCustFormPrinter As System.Windows.Forms.Label
+    Public WithEvents Label34 As System.Windows.Forms.Label
+    Public WithEvents Label5 As System.Windows.Forms.Label
+    Public WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents _SSTab1_TabPage_POSType As System.Windows.Forms.TabPage
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+#End Region
+End Class
