@@ -60,6 +60,48 @@ Public Class cMenuItem
             m_MenuItemModifiers = Value
         End Set
     End Property
+    ''' <summary>
+    ''' Reads a MENUITEM element as the menu extractor writes it; PRICE fills the first price and
+    ''' each MENUITEMMODGRP becomes a modifier group keyed by its MODGRPID.
+    ''' </summary>
+    Public Sub New(ByVal menuItemElem As XmlElement)
+        MenuItemID = menuItemElem.GetAttribute("ITEMID")
+        ShortDesc = menuItemElem.GetAttribute("SHORTDESC")
+        LongDesc = menuItemElem.GetAttribute("LONGDESC")
+        Try
+            Price(0) = CDbl(menuItemElem.GetAttribute("PRICE"))
+        Catch ex As Exception
+            Price(0) = 0
+        End Try
+        Try
+            Dim ModGroupsList As XmlNodeList = menuItemElem.GetElementsByTagName("MENUITEMMODGRP")
+            Dim currModGroup As XmlElement
+            Dim currItem As cModifierGroup
+            For Each currModGroup In ModGroupsList
+                currItem = New cModifierGroup(currModGroup)
+                MenuItemModifiers.Add(currItem, currItem.ID.ToString)
+            Next
+        Catch ex As Exception
+        End Try
+    End Sub
+    Public Function getMenuItemElem(ByVal currDoc As XmlDocument) As XmlElement
+        Dim itemElem As XmlElement = currDoc.CreateElement("MENUITEM")
+        itemElem.SetAttribute("ITEMID", MenuItemID.ToString)
+        itemElem.SetAttribute("SHORTDESC", ShortDesc)
+        itemElem.SetAttribute("LONGDESC", LongDesc)
+        If Price(0) > 0 Then
+            itemElem.SetAttribute("PRICE", Price(0).ToString)
+        End If
+        Dim modsElem As XmlElement = currDoc.CreateElement("MENUITEMMODIFIERS")
+        Dim currModGroup As cModifierGroup
+        For Each currModGroup In MenuItemModifiers
+            Dim modGrpElem As XmlElement = currDoc.CreateElement("MENUITEMMODGRP")
+            modGrpElem.SetAttribute("MODGRPID", currModGroup.ID.ToString)
+            modsElem.AppendChild(modGrpElem)
+        Next
+        itemElem.AppendChild(modsElem)
+        Return itemElem
+    End Function
 End Class
 Public Class cMenuItems
     Dim m_MenuItems As New Collection
