@@ -2377,7 +2377,7 @@ ErrorHandler:
                     addContactSucceeded = readContactElem(ContactList(0))
 
                     If Not xdoc Is Nothing Then
-                        xeltImportedContact = ContactList(0).CloneNode(True)
+                        xeltImportedContact = xeltCustomChitCheck.OwnerDocument.ImportNode(ContactList(0), True)
                         xeltCustomChitCheck.AppendChild(xeltImportedContact)
                     End If
 

@@ -74,7 +74,7 @@ Err_Section:
         'appending each commands onto the end of a print command in order
         Dim printStyle As XmlElement
         For loopCount = 1 To printRequestElem.ChildNodes.Count
-            commandsElem.AppendChild(printRequestElem.ChildNodes(0))
+            commandsElem.AppendChild(gloCurrDoc.ImportNode(printRequestElem.ChildNodes(loopCount - 1), True))
         Next
 
         printStyle = gloCurrDoc.CreateElement("PRINTSTYLE")
