@@ -1,0 +1,82 @@
+using System;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading;
+using DorroVia.Client.StoreIntegration.Transport;
+using DorroVia.POSLink.SecureConfiguration;
+using log4net;
+using Xunit;
+
+namespace DorroVia.Client.StoreIntegration.Tests
+{
+    // The listener is built as the polling client builds it: default constructor, settings from
+    // the store beside the dll in this test's output folder, pointed at a free loopback port.
+    public class RequestListenerTests
+    {
+        static readonly ILog Log = LogManager.GetLogger("StoreIntegrationTests");
+
+        static void StoreForLoopback()
+        {
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+
+            AppSettings settings = AppSettings.InitializeNew();
+            settings.Password = "store";
+            settings.SetValue("INSTORESERVICES", "SERVICEIPADDRESS", "127.0.0.1");
+            settings.SetValue("INSTORESERVICES", "SERVICETCPPORT", port.ToString());
+            settings.SetValue("INSTORESERVICES", "MAXWAITSECONDS", "5");
+            Assert.True(settings.Save(), settings.LastErrorMessage);
+        }
+
+        static IServiceResponse Send(RequestListener listener, string contents)
+        {
+            listener.StartListening();
+            try
+            {
+                while (!listener.IsActive) Thread.Sleep(50);
+                Thread.Sleep(300);
+                var request = new ServiceRequest { RequestContents = contents };
+                return Transport.Client.ExecuteRequest(request, new Configuration(), Log);
+            }
+            finally
+            {
+                listener.StopListening();
+            }
+        }
+
+        [Fact]
+        public void ListenerAnswersThroughItsFulfillRequestHandler()
+        {
+            StoreForLoopback();
+            var listener = new RequestListener();
+            listener.FulfillRequest += request => new ServiceResponse { ReplyContents = "<POSRESPONSE>" + request.RequestContents + "</POSRESPONSE>" };
+
+            IServiceResponse response = Send(listener, "<POSREQUEST><POSSTATUS/></POSREQUEST>");
+
+            Assert.Null(response.FailReason);
+            Assert.Equal("<POSRESPONSE><POSREQUEST><POSSTATUS/></POSREQUEST></POSRESPONSE>", response.ReplyContents);
+        }
+
+        [Fact]
+        public void ListenerWithoutSubscriberRepliesWithTheReason()
+        {
+            StoreForLoopback();
+
+            IServiceResponse response = Send(new RequestListener(), "<POSREQUEST><POSSTATUS/></POSREQUEST>");
+
+            Assert.Equal("No Fulfillment Subscriber", response.FailReason);
+        }
+
+        [Fact]
+        public void ListenerRefusesAnInvalidStore()
+        {
+            File.Delete(AppSettings.SecureConfigurationPath());
+
+            var e = Assert.Throws<ApplicationException>(() => new RequestListener());
+            Assert.Equal("Configuration Is Invalid", e.Message);
+        }
+    }
+}
