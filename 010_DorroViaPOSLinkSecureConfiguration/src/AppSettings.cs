@@ -143,6 +143,9 @@ namespace DorroVia.POSLink.SecureConfiguration
         /// </summary>
         public bool Save()
         {
+            // An instance that did not open (a wrong password) writes nothing.
+            if (!IsValid)
+                return false;
             try
             {
                 XmlDocument document = m_isNew ? NewDocument() : ReadStore();

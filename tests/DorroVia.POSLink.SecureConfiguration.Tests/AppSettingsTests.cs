@@ -29,6 +29,9 @@ namespace DorroVia.POSLink.SecureConfiguration.Tests
             Assert.False(wrong.IsValid);
             Assert.NotEmpty(wrong.LastErrorMessage);
             Assert.Equal("", wrong.GetValue("GENERAL", "SITEID"));
+            wrong.SetValue("GENERAL", "SITEID", "9999");
+            Assert.False(wrong.Save());
+            Assert.Equal("1042", AppSettings.Open("secret").GetValue("GENERAL", "SITEID"));
         }
 
         [Fact]
