@@ -130,7 +130,7 @@ Namespace IberLib53
             Return e.Id
         End Function
 
-        ''' <summary>Ends the item begun last; an item whose modifier groups lack their minimum is taken off.</summary>
+        ''' <summary>Ends the item begun last; an item whose modifier groups lack their minimum is voided.</summary>
         Public Sub EndItem(term As Integer) Implements IberFuncs.EndItem
             Dim t = Pos.Term(term)
             Pos.Emp(term)
@@ -141,8 +141,7 @@ Namespace IberLib53
                 For Each g In Groups(e)
                     If ModsIn(e, g) < CInt(g.F("MIN")) Then
                         For Each x In item.Tree()
-                            x.Check.Entries.Remove(x)
-                            t.Pending.Remove(x)
+                            x.F("MOD_CODE") = 8
                         Next
                         Throw Pos.Fail(41, String.Format("item {0} needs {1} of {2}", e.S("DATA"), g.S("MIN"), g.S("NAME")))
                     End If
@@ -291,6 +290,7 @@ Namespace IberLib53
                 dst.Entries.Add(e)
                 e.Check = dst
             Next
+            dst.F("ORDERMODE") = src.F("ORDERMODE")
             Pos.Term(term).Selected.Clear()
         End Sub
 

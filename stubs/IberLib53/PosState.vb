@@ -313,9 +313,10 @@ Namespace IberLib53
             Return e
         End Function
 
-        ''' <summary>Seconds since the POS's day zero, as its time fields hold them.</summary>
+        ''' <summary>Seconds since the POS's day zero (4 PM standard time), as its time fields hold them.</summary>
         Public Function Now() As String
-            Return CLng((DateTime.Now - #12/30/1899 4:00:00 PM#).TotalSeconds).ToString(Inv)
+            Dim t = DateTime.Now
+            Return CLng((t - #12/30/1899 4:00:00 PM#).TotalSeconds - If(t.IsDaylightSavingTime(), 3600, 0)).ToString(Inv)
         End Function
 
         ''' <summary>Writes a line to the terminal's debug output, %IBERDIR%\TMP\DEBOUT.&lt;terminal&gt;.</summary>
