@@ -56,13 +56,13 @@ Namespace IberLib53
             Return tbl.Id
         End Function
 
-        ''' <summary>The check ID holds the table ID above bit 20 and the check number below it.</summary>
+        ''' <summary>The check ID holds the table ID (1 to 2047, then again from 1) above bit 20 and the check number below it.</summary>
         Public Function AddCheck(term As Integer, tableId As Integer) As Integer Implements IberFuncs.AddCheck
             Pos.Emp(term)
             Dim tbl = DirectCast(Pos.Find(520, tableId), Table)
             If tbl.Closed Then Throw Pos.Fail(20, "table " & tableId & " is closed")
             Dim c As New Check With {.Table = tbl}
-            c.F("ID") = (tbl.Id << 20) Or (Pos.List(540).Count() + 1)
+            c.F("ID") = (((tbl.Id - 1) Mod 2047 + 1) << 20) Or (Pos.List(540).Count() + 1)
             c.F("TABLE_ID") = tbl.Id
             c.F("CLOSED") = 0
             c.F("ORDERMODE") = Pos.Find(640, CInt(tbl.F("QUEUE"))).F("DEFOMODE")
