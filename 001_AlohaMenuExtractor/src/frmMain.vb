@@ -21,7 +21,9 @@ Friend Class frmMain
     Public Sub getCmdLineArgs()
         Dim thisArray() As String
         Dim idx As Short
-        thisArray = Split(Command(), "/")
+        ' Where paths begin with "/" as well, a "/" starts a switch only at the start of a word that
+        ' holds no other "/", so "/XMLFULLPATH /tmp/menu.xml" keeps its path.
+        thisArray = If(IO.Path.DirectorySeparatorChar = "/"c, System.Text.RegularExpressions.Regex.Split(Command(), "(?<=^|\s)/(?=[^/\s]*(?:\s|$))"), Split(Command(), "/"))
 
         If UBound(thisArray) < 0 Then
             End
@@ -58,7 +60,7 @@ Friend Class frmMain
                 If StrComp(thisCmd(0), "XMLPATH", CompareMethod.Text) = 0 Then
                     ' Takes everything after the first space, so the path may contain spaces. For
                     ' example, the piece "XMLPATH C:\My Dir\ " yields "C:\My Dir\ ", trailing
-                    ' space included. A path cannot contain "/" because the line was split on it.
+                    ' space included. On Windows a path cannot contain "/" because the line was split on it.
                     Dim str As String = thisArray(idx)
                     Dim thispath As String = str.Substring(str.IndexOf(" ") + 1)
                     gloXMLOutputPath = thispath
@@ -66,11 +68,13 @@ Friend Class frmMain
                 If StrComp(thisCmd(0), "XMLFULLPATH", CompareMethod.Text) = 0 Then
                     Dim str As String = thisArray(idx)
                     Dim thispath As String = str.Substring(str.IndexOf(" ") + 1)
-                    gloXMLFullOutputPath = thispath
+                    ' The space before the next switch is dropped, as Windows drops it from a file name.
+                    gloXMLFullOutputPath = thispath.TrimEnd()
                 End If
                 If StrComp(thisCmd(0), "ALOHAPATH", CompareMethod.Text) = 0 Then
                     ' Only the first word is kept, so this path cannot contain spaces.
-                    gloDatabasePath = thisCmd(1)
+                    ' Backslashes become the platform's separator, as callers write "%IBERDIR%\data\".
+                    gloDatabasePath = thisCmd(1).Replace("\", IO.Path.DirectorySeparatorChar)
                 End If
                 If StrComp(thisCmd(0), "SUBSCRIBERID", CompareMethod.Text) = 0 Then
                     gloSubscriberID = thisCmd(1)
