@@ -38,8 +38,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
     Private Shared DST_START() As DateTime = {#4/2/2006#, #3/11/2007#, #3/9/2008#, #3/8/2009#, #3/14/2010#, #3/13/2011#, #3/11/2012#, #3/10/2013#, #3/9/2014#, #3/8/2015#, #3/13/2016#, #3/12/2017#, #3/11/2018#}
     ''' <summary>
     ''' DST_END(i) belongs to the same year as DST_START(i). ALOHA_START_DATE reads both at index
-    ''' (current year - 2006), e.g. 2012 gives index 6. Both arrays need an entry for the year in
-    ''' which the process first computes the offset.
+    ''' (current year - 2006), e.g. 2012 gives index 6; later years follow the same rule.
     ''' </summary>
     Private Shared DST_END() As DateTime = {#10/29/2006#, #11/4/2007#, #11/2/2008#, #11/1/2009#, #11/7/2010#, #11/6/2011#, #11/4/2012#, #11/3/2013#, #11/2/2014#, #11/1/2015#, #11/6/2016#, #11/5/2017#, #11/4/2018#}
 
@@ -922,14 +921,25 @@ Partial Public Class AlohaInterface : Implements IDisposable
             Static startDate As DateTime = DateTime.MinValue
             Dim yearIdx As Integer
             Dim currentTime As DateTime
+            Dim dstStart, dstEnd As DateTime
 
             If startDate = DateTime.MinValue Then
                 If ObservesDST() Then
                     currentTime = DateTime.Now
                     ' Index into the DST tables, e.g. a current year of 2015 gives index 9.
                     yearIdx = currentTime.Year - 2006
+                    If yearIdx < DST_START.Length Then
+                        dstStart = DST_START(yearIdx)
+                        dstEnd = DST_END(yearIdx)
+                    Else
+                        ' Past the tables, their rule: the second Sunday of March to the first Sunday of November.
+                        dstStart = New DateTime(currentTime.Year, 3, 8)
+                        dstStart = dstStart.AddDays((7 - dstStart.DayOfWeek) Mod 7)
+                        dstEnd = New DateTime(currentTime.Year, 11, 1)
+                        dstEnd = dstEnd.AddDays((7 - dstEnd.DayOfWeek) Mod 7)
+                    End If
 
-                    If currentTime < DST_START(yearIdx) AndAlso currentTime >= DST_END(yearIdx) Then
+                    If currentTime < dstStart OrElse currentTime >= dstEnd Then
                         startDate = #12/30/1899 4:00:00 PM#
                     Else
                         startDate = #12/30/1899 5:00:00 PM#
@@ -2334,6 +2344,14 @@ ReportError:
                 Return Byte.Parse(_object.GetStringVal("QUANTITY"))
             End Get
         End Property
+
+        ''' <summary>
+        ''' The entry types that GETCHECKDETAILS writes out: an item, and the root entry of a combo.
+        ''' </summary>
+        Public Enum popEntryType As Byte
+            popEntTypeItem = EntryType.ET_ITEM
+            popEntTypeComboRoot = 104
+        End Enum
 
         ' The type of the entry (see EntryType).
         Public ReadOnly Property AlohaEntryType As Byte

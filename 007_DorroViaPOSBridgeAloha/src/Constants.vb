@@ -83,4 +83,11 @@ Module Constants
     ''' Equal to the literal "PARTIAL" that CreateAndSend writes into CUT elements.
     ''' </summary>
     Public Const TEXT_PARTIAL As String = "PARTIAL"
+
+    ''' <summary>
+    ''' The ADDCOMP attribute that holds the comp amount, named as the ADDTENDER amount.
+    ''' </summary>
+    Public Function TAG_COMPAMT() As String
+        Return BribeRio.Common.modXMLConsts.TAG_AMOUNT
+    End Function
 End Module
