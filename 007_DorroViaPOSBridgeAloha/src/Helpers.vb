@@ -54,8 +54,8 @@ Module Helpers
         Finally
             ' Both COM wrappers are released here, even after an exception, with the item released
             ' before its enumerator.
-            If Not targetObject Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(targetObject)
-            If Not targetObjectEnum Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(targetObjectEnum)
+            If Not targetObject Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(targetObject) Then Runtime.InteropServices.Marshal.ReleaseComObject(targetObject)
+            If Not targetObjectEnum Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(targetObjectEnum) Then Runtime.InteropServices.Marshal.ReleaseComObject(targetObjectEnum)
         End Try
 
         Return retval

@@ -755,8 +755,8 @@ StepErrorHandler:
         itemDesc = currItem.GetStringVal("LONGNAME")
 
         ' ReleaseComObject drops the COM reference now instead of at finalization.
-        Runtime.InteropServices.Marshal.ReleaseComObject(currItem)
-        Runtime.InteropServices.Marshal.ReleaseComObject(itemsEnum)
+        If Runtime.InteropServices.Marshal.IsComObject(currItem) Then Runtime.InteropServices.Marshal.ReleaseComObject(currItem)
+        If Runtime.InteropServices.Marshal.IsComObject(itemsEnum) Then Runtime.InteropServices.Marshal.ReleaseComObject(itemsEnum)
 
         currItem = Nothing
         itemsEnum = Nothing
@@ -767,12 +767,12 @@ StepErrorHandler:
 
 HandleError:
         If Not (IsNothing(currItem)) Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(currItem)
+            If Runtime.InteropServices.Marshal.IsComObject(currItem) Then Runtime.InteropServices.Marshal.ReleaseComObject(currItem)
             currItem = Nothing
         End If
 
         If Not (IsNothing(itemsEnum)) Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(itemsEnum)
+            If Runtime.InteropServices.Marshal.IsComObject(itemsEnum) Then Runtime.InteropServices.Marshal.ReleaseComObject(itemsEnum)
             currItem = Nothing
         End If
 
@@ -811,12 +811,12 @@ HandleError:
 ' both paths.
 HandleError:
         If Not (IsNothing(currTender)) Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(currTender)
+            If Runtime.InteropServices.Marshal.IsComObject(currTender) Then Runtime.InteropServices.Marshal.ReleaseComObject(currTender)
             currTender = Nothing
         End If
 
         If Not (IsNothing(tendersEnum)) Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(tendersEnum)
+            If Runtime.InteropServices.Marshal.IsComObject(tendersEnum) Then Runtime.InteropServices.Marshal.ReleaseComObject(tendersEnum)
             currTender = Nothing
         End If
 
