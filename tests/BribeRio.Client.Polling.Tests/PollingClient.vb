@@ -51,13 +51,22 @@ Public Class PollingClient
         settings.SetValue("INSTORESERVICES", "PUBDIR", PubDir)
         settings.SetValue("HTTP", "SECURESERVICEURL", "http://127.0.0.1:" & orderServerPort & "/")
         settings.SetValue("HTTP", "REQUESTTIMEOUT", "10")
+        ' the POS terminal and login the provider works with (stubs/Aloha/DATA/IBERLIB53.XML)
+        For Each key In {"TERMID=1", "COMEMPID=100", "COMEMPJC=10", "COMEMPPW=1234", "QUEUEID=1", "DEFAULTTBLID=10"}
+            settings.SetValue("ALOHAINT", key.Split("="c)(0), key.Split("="c)(1))
+        Next
         Assert.True(settings.Save(), settings.LastErrorMessage)
         File.Copy(AppSettings.SecureConfigurationPath(), Path.Combine(Install, "SecureConfiguration.scfg"))
 
         If providerType Is Nothing Then
-            Run("OrderServer.exe", orderServerPort & " " & Orders)
-            Run("BribeRio.Client.Polling.exe", "")
-            WaitFor(Function() Log().Contains("ORDER BRIDGE INTERFACE INIT COMPLETED"))
+            Try
+                Run("OrderServer.exe", orderServerPort & " " & Orders)
+                Run("BribeRio.Client.Polling.exe", "")
+                WaitFor(Function() Log().Contains("ORDER BRIDGE INTERFACE INIT COMPLETED"))
+            Catch
+                Dispose()
+                Throw
+            End Try
         Else
             Dim config = Path.Combine(Install, "BribeRio.Client.Polling.exe.config")
             File.WriteAllText(config, File.ReadAllText(config).Replace("DorroVia.POSBridge.Aloha.AlohaPOSBridgeProvider,", providerType & ","))
