@@ -27,7 +27,8 @@ Module MenuExtraction
 
         feedback.ReportLog("Generating XML Menu", False)
 
-        capCmd = My.Application.Info.DirectoryPath & "\AlohaMenuExtractor.exe /SUBSCRIBERID " & subscriberId &
+        ' Path.Combine joins with the platform's separator, so the program's folder is found on Mono too.
+        capCmd = IO.Path.Combine(My.Application.Info.DirectoryPath, "AlohaMenuExtractor.exe") & " /SUBSCRIBERID " & subscriberId &
             " /LOCATIONID " & licenseeSiteId &
             " /S " & menuFilter &
             " /XMLFULLPATH " & targetFile & getPOSMenuDataDir()

@@ -308,12 +308,12 @@ Module modBridgeFuncs
 
     ''' <summary>
     ''' Returns a command-line fragment with a leading space. If IBERDIR is unset, the path is just
-    ''' "\data\".
+    ''' "\DATA\", as the rest of the provider names the folder.
     ''' </summary>
     Public Function getPOSMenuDataDir() As String
         Dim tempStr As String
         tempStr = Environ("IBERDIR")
-        getPOSMenuDataDir = " /ALOHAPATH " & tempStr & "\data\"
+        getPOSMenuDataDir = " /ALOHAPATH " & tempStr & "\DATA\"
 
     End Function
 
