@@ -15,6 +15,7 @@ Friend Module X11
     Private Declare Function XGetWindowAttributes Lib "libX11.so.6" (ByVal display As IntPtr, ByVal window As IntPtr, ByVal attributes As Byte()) As Integer
     Private Declare Function XTranslateCoordinates Lib "libX11.so.6" (ByVal display As IntPtr, ByVal source As IntPtr, ByVal target As IntPtr, ByVal x As Integer, ByVal y As Integer, ByRef targetX As Integer, ByRef targetY As Integer, ByRef child As IntPtr) As Integer
     Private Declare Function XFlush Lib "libX11.so.6" (ByVal display As IntPtr) As Integer
+    Private Declare Function XRaiseWindow Lib "libX11.so.6" (ByVal display As IntPtr, ByVal window As IntPtr) As Integer
     Private Declare Function XTestFakeMotionEvent Lib "libXtst.so.6" (ByVal display As IntPtr, ByVal screen As Integer, ByVal x As Integer, ByVal y As Integer, ByVal delay As IntPtr) As Integer
     Private Declare Function XTestFakeButtonEvent Lib "libXtst.so.6" (ByVal display As IntPtr, ByVal button As Integer, ByVal press As Boolean, ByVal delay As IntPtr) As Integer
 
@@ -38,6 +39,8 @@ Friend Module X11
                 Dim size = Attributes(display, lowest)
                 Dim rootX, rootY As Integer, ignored As IntPtr
                 XTranslateCoordinates(display, lowest, XDefaultRootWindow(display), BitConverter.ToInt32(size, 8) \ 2, BitConverter.ToInt32(size, 12) \ 2, rootX, rootY, ignored)
+                ' on top of other programs' windows on the same display, so that the click reaches it
+                XRaiseWindow(display, window)
                 XTestFakeMotionEvent(display, -1, rootX, rootY, IntPtr.Zero)
                 XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
                 XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
