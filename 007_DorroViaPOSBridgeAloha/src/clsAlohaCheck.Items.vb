@@ -51,12 +51,10 @@ Partial Class clsAlohaCheck
             currItemObj.ItemID = alohaItemID
             currItemObj.Desc = itemDesc
             currItemObj.Price = computePriceForItem(xeltItem)
-            xeltChitItem = Nothing
-            If Not xeltCustomChitItemRequests Is Nothing Then
-                xeltChitItem = xeltCustomChitItemRequests.OwnerDocument.CreateElement("ADDITEM")
-                xeltChitItem.SetAttribute("FOR", xeltItem.GetAttribute("FOR"))
-                xeltChitItem.SetAttribute("CHITTEXT", itemDesc)
-            End If
+            ' The copy also carries the messages into currItemObj, so it is made without a chit too.
+            xeltChitItem = If(xeltCustomChitItemRequests Is Nothing, gloPOSResponse, xeltCustomChitItemRequests.OwnerDocument).CreateElement("ADDITEM")
+            xeltChitItem.SetAttribute("FOR", xeltItem.GetAttribute("FOR"))
+            xeltChitItem.SetAttribute("CHITTEXT", itemDesc)
             If gloInterfaceCredentials.PriceOnly Then
                 gloAlohaCmd.GetCheckTotal(intCheckID, subTotalBefore, checkTax)
             End If
@@ -131,7 +129,7 @@ Partial Class clsAlohaCheck
             If entered > 0 Then
                 currItemObj.Qty = entered
                 gloItems.Add(currItemObj)
-                If Not xeltChitItem Is Nothing Then
+                If Not xeltCustomChitItemRequests Is Nothing Then
                     xeltChitItem.SetAttribute("QTY", entered.ToString)
                     xeltCustomChitItemRequests.AppendChild(xeltChitItem)
                 End If

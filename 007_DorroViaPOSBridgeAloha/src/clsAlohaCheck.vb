@@ -2065,8 +2065,8 @@ ErrorHandler:
         On Error Resume Next
         attrValue = ""
         attrValue = checkRequest.GetAttribute("PRICEONLY")
-        ' Any non-empty PRICEONLY value, "N" included, turns on price-only mode. This method only
-        ' ever sets PriceOnly to True, never back to False.
+        gloInterfaceCredentials.PriceOnly = False
+        ' Any non-empty PRICEONLY value, "N" included, turns on price-only mode.
         If Len(attrValue) > 0 Then
             gloInterfaceCredentials.PriceOnly = True
             checkResponseElement.AppendChild(pricingResponseElement)
