@@ -295,10 +295,9 @@ Partial Public Class AlohaInterface : Implements IDisposable
             ' outer handler logs it, and the method returns 0.
             feedback.ReportDebug(110, workingCheck.ToString, False)
 
-            ' TableID scans every employee's open tables for this check. It yields that table's
-            ' TABLEDEF_ID, or 0 when no open table lists the check, and that value becomes the
-            ' second argument to AddCheck.
-            Dim orderMode As Integer = workingCheck.TableID
+            ' GetTableId scans every employee's open tables for this check. It yields that table's
+            ' internal ID, as AddCheck takes it, or 0 when no open table lists the check.
+            Dim orderMode As Integer = GetTableId(internalCheckId, feedback)
             workingCheck.Dispose()
 
             newCheckId = IberFuncs.AddCheck(termId, orderMode)
@@ -1884,7 +1883,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
 #End Region
 
         ''' <summary>
-        ''' Looks up through Globals.alohaDepot, not this check's depot. Returns "" when no FILE_ORD
+        ''' Looks up through this check's depot. Returns "" when no FILE_ORD
         ''' row has the ID or a row cannot be read.
         ''' </summary>
         Private Function GetOrderModeDescription(ByRef orderMode As Integer) As String
@@ -1898,7 +1897,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
             ' moreRows, and Resume Next continues at the following statement, so the If and While
             ' tests then skip or end the loop.
             On Error GoTo NoMoreRows
-            orderModes = Globals.alohaDepot.GetEnum(AlohaType.FILE_ORD) 'Order mode
+            orderModes = IberDepot.GetEnum(AlohaType.FILE_ORD) 'Order mode
 
             If moreRows Then
                 orderModeObj = orderModes.First
