@@ -1,7 +1,8 @@
 ' Stand-in for ADODB (ActiveX Data Objects), with only the members the programs call. A
 ' connection names a folder of dBASE tables (SourceDB=<folder> of the Visual FoxPro driver's
 ' connection string); a recordset reads one table, or the rows of one "select * from <table>
-' [order by <fields>]" statement, through NetTopologySuite's DbfReader.
+' [order by <fields>]" statement, through NetTopologySuite's DbfReader. Any other connection
+' string is opened through ODBC (System.Data.Odbc over unixODBC).
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports NetTopologySuite.IO.Esri.Dbf
@@ -22,6 +23,7 @@ End Enum
 
 Public Class Connection
     Public ConnectionString As String = ""
+    Private odbc As System.Data.Odbc.OdbcConnection
 
     ''' <summary>
     ''' The folder of the tables: the SourceDB entry of the connection string.
@@ -32,9 +34,18 @@ Public Class Connection
         End Get
     End Property
 
+    ''' <summary>
+    ''' A string with a SourceDB entry names a folder of dBASE tables; any other names an ODBC
+    ''' driver or DSN and is opened through unixODBC, which throws with the driver's message.
+    ''' </summary>
     Public Overridable Sub Open(Optional ByVal ConnectionString As String = "")
         If ConnectionString <> "" Then Me.ConnectionString = ConnectionString
-        If Not Directory.Exists(SourceDB) Then Throw New DirectoryNotFoundException("SourceDB not found: " & SourceDB)
+        If Not Regex.IsMatch(Me.ConnectionString, "(?:^|;)\s*SourceDB=", RegexOptions.IgnoreCase) Then
+            odbc = New System.Data.Odbc.OdbcConnection(Me.ConnectionString)
+            odbc.Open()
+        ElseIf Not Directory.Exists(SourceDB) Then
+            Throw New DirectoryNotFoundException("SourceDB not found: " & SourceDB)
+        End If
     End Sub
 
     ''' <summary>
