@@ -29,7 +29,7 @@ Public Class AddCheckTests
     End Function
 
     ''' <summary>The PRINTCENTERED and PRINTLINE texts of each job printed on the printer.</summary>
-    Friend Shared Function Printed(site As AlohaSite, printer As Integer) As List(Of String())
+    Private Shared Function Printed(site As AlohaSite, printer As Integer) As List(Of String())
         Dim dir = Path.Combine(site.IberDir, "TMP", "PRINT", printer.ToString())
         If Not Directory.Exists(dir) Then Return New List(Of String())
         Return Directory.GetFiles(dir).OrderBy(Function(f) f).Select(
