@@ -1,0 +1,151 @@
+Imports System.IO
+Imports DorroVia.POSLink.SecureConfiguration
+Imports Xunit
+
+''' <summary>
+''' The configuration program's jobs through frmMain's own handlers, on a display. The store is the
+''' file beside the store's dll in this test's output folder; the tests run one after another.
+''' </summary>
+Public Class ConfigurationFormTests
+
+    Private Shared ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
+
+    ''' <summary>
+    ''' A new store with password "secret" and the given "SECTION/KEY=value" entries.
+    ''' </summary>
+    Private Shared Sub NewStore(ByVal ParamArray entries() As String)
+        Dim settings As AppSettings = AppSettings.InitializeNew()
+        settings.Password = "secret"
+        For Each entry As String In entries
+            Dim parts() As String = entry.Split("/"c, "="c)
+            settings.SetValue(parts(0), parts(1), parts(2))
+        Next
+        Assert.True(settings.Save(), settings.LastErrorMessage)
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program on a new store and logs in with its password.
+    ''' </summary>
+    Private Shared Function LogIn(ByVal ParamArray entries() As String) As MainForm
+        NewStore(entries)
+        Dim main As New MainForm
+        main.Form.Show()
+        main.Click("tmrStart_Tick", MainForm.Typing("cmdOK", "secret"))
+        Assert.True(main("SSTab1").Visible)
+        Return main
+    End Function
+
+    <Fact>
+    Public Sub FirstRunRefusesABlankPasswordIgnoresDifferingOnesAndSetsTheRepeatedOne()
+        MainForm.OnUiThread(
+            Sub()
+                File.Delete(AppSettings.SecureConfigurationPath())
+                Dim main As New MainForm
+                main.Form.Show()
+                Dim shown = main.Click("tmrStart_Tick", MainForm.Typing("cmdAccept", " ", " "), Sub(blank) blank.Controls.OfType(Of Button)().First().PerformClick(),
+                                       MainForm.Typing("cmdAccept", "secret", "Secret"), MainForm.Typing("cmdAccept", "secret", "secret"))
+                Assert.Equal({"Set Config Password: ", "Change Password: Blank Password Is Disallowed!", "Set Config Password: ", "Set Config Password: "}, shown)
+                Assert.True(AppSettings.Open("secret").IsValid)
+                Assert.True(main("SSTab1").Visible)
+                main.Form.Dispose()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LoginAsksAgainAfterAWrongPasswordAndCancelEndsTheProgram()
+        MainForm.OnUiThread(
+            Sub()
+                NewStore()
+                Dim main As New MainForm
+                main.Form.Show()
+                Dim warned As Boolean = False
+                main.Click("tmrStart_Tick", MainForm.Typing("cmdOK", "guess"),
+                           Sub(again)
+                               warned = again.Controls("Picture1").Visible
+                               MainForm.Typing("cmdOK", "secret")(again)
+                           End Sub)
+                Assert.True(warned)
+                Assert.Equal("secret", main("m_password"))
+                Assert.True(main("SSTab1").Visible)
+                main.Form.Dispose()
+
+                main = New MainForm
+                main.Form.Show()
+                main.Click("tmrStart_Tick", MainForm.Typing("cmdCancel"))
+                Assert.False(main("SSTab1").Visible)
+                Assert.False(main.Form.Visible)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsLoadIntoTheTabsTrimmedByThePos()
+        MainForm.OnUiThread(
+            Sub()
+                Dim main As MainForm = LogIn("GENERAL/POS=AlohaInt", "GENERAL/SITEID=1042", "GENERAL/USEHTTP=FALSE", "GENERAL/USEFILE=TRUE",
+                                             "ALOHAINT/TERMID=7", "ALOHAINT/ALOHATYPE=QUICK", "CUSTOMFORM/CUSTFORM=TRUE", "CUSTOMFORM/CUSTFORMPRINTER=Kitchen")
+                Assert.Equal({"General", "HTTP / FILE", "In Store Services", "Aloha TS/QS"},
+                             CType(main("SSTab1"), TabControl).TabPages.Cast(Of TabPage)().Select(Function(p) p.Text))
+                Assert.EndsWith(" - Aloha (COM)", main.Form.Text)
+                Assert.Equal("1042", main("txtSiteID").Text)
+                Assert.Equal("7", main("txtTermID").Text)
+                Assert.Equal("60", main("txtChkFreq").Text)
+                Assert.True(main("rbAlohaQS").Checked)
+                Assert.False(main("frameHTTP").Enabled)
+                Assert.True(main("frameFile").Enabled)
+                main("SSTab1").SelectedIndex = 3
+                Assert.Equal("Kitchen", main("txtCustFormPrinter").Text)
+                Assert.True(main("txtCustFormPrinter").Visible)
+                main("chkCustForm").CheckState = CheckState.Unchecked
+                Assert.False(main("txtCustFormPrinter").Visible)
+                main.Form.Dispose()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SaveRefusesHttpWithFileAndWritesEveryKeyKeepingOthers()
+        MainForm.OnUiThread(
+            Sub()
+                Dim main As MainForm = LogIn("GENERAL/POS=MICROS3700", "GENERAL/SITEID=1042", "LTT/P1=kept", "MICROS3700/DBSERVER=res")
+                main("txtSiteID").Text = "2001"
+                main("chkUseFile").Checked = True
+                Assert.EndsWith(": Http And File Interfaces Are Mutually Exclusive", main.Click("cmdSave_Click").Single())
+                Assert.Equal("1042", AppSettings.Open("secret").GetValue("GENERAL", "SITEID"))
+
+                main("chkUseHTTP").Checked = False
+                Assert.Equal("CHANGES SAVED: Changes saved to " & AppSettings.SecureConfigurationPath(), main.Click("cmdSave_Click").Single())
+                Dim saved As AppSettings = AppSettings.Open("secret")
+                Assert.Equal("2001", saved.GetValue("GENERAL", "SITEID"))
+                Assert.Equal("FALSE", saved.GetValue("GENERAL", "USEHTTP"))
+                Assert.Equal("TRUE", saved.GetValue("GENERAL", "USEFILE"))
+                Assert.Equal("MICROS3700", saved.GetValue("GENERAL", "POS"))
+                Assert.Equal("res", saved.GetValue("MICROS3700", "DBSERVER"))
+                Assert.Equal("False", saved.GetValue("INSTORESERVICES", "INSTORESERVICESENABLED"))
+                Assert.Equal("kept", saved.GetValue("LTT", "P1"))
+                main.Form.Dispose()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ChangePasswordReplacesTheStoredOne()
+        MainForm.OnUiThread(
+            Sub()
+                Dim main As MainForm = LogIn()
+                Dim shown = main.Click("cmdChangePassword_Click", MainForm.Typing("cmdAccept", "newer", "newer"))
+                Assert.EndsWith(": New Password Saved", shown.Last())
+                Assert.True(AppSettings.Open("newer").IsValid)
+                Assert.False(AppSettings.Open("secret").IsValid)
+                main.Form.Dispose()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TerminateAlohaSaysWhenNoFrontOfHouseRuns()
+        MainForm.OnUiThread(
+            Sub()
+                Dim main As New MainForm
+                Assert.Equal({"Cannot find Aloha!: Cannot find an instance of IBER / IBERQS running on this computer!"}, main.Click("btnKillAloha_Click"))
+                main.Form.Dispose()
+            End Sub)
+    End Sub
+
+End Class
