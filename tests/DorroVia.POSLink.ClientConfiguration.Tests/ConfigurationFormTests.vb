@@ -1,5 +1,7 @@
+Imports System.Data.Odbc
 Imports System.IO
 Imports DorroVia.POSLink.SecureConfiguration
+Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>
@@ -9,6 +11,20 @@ Imports Xunit
 Public Class ConfigurationFormTests
 
     Private Shared ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
+    ' The program names its files as the base directory plus a name, which under the test runner
+    ' lacks the final separator: the files it reads are put where it looks.
+    Private Shared ReadOnly ProgramBase As String = AppDomain.CurrentDomain.BaseDirectory
+
+    ''' <summary>
+    ''' unixODBC reads its drivers and DSNs from this folder: the SQLite ODBC driver under the name
+    ''' "SQL Server" (the Dinerware stand-in) and a DSN "Micros" on it; Mono keeps its registry here.
+    ''' </summary>
+    Shared Sub New()
+        Environment.SetEnvironmentVariable("ODBCSYSINI", Folder)
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Folder, "registry"))
+        File.WriteAllText(Path.Combine(Folder, "odbcinst.ini"), "[SQL Server]" & vbLf & "Driver=libsqlite3odbc.so" & vbLf)
+        File.WriteAllText(Path.Combine(Folder, "odbc.ini"), "[Micros]" & vbLf & "Driver=SQL Server" & vbLf)
+    End Sub
 
     ''' <summary>
     ''' A new store with password "secret" and the given "SECTION/KEY=value" entries.
@@ -144,6 +160,76 @@ Public Class ConfigurationFormTests
             Sub()
                 Dim main As New MainForm
                 Assert.Equal({"Cannot find Aloha!: Cannot find an instance of IBER / IBERQS running on this computer!"}, main.Click("btnKillAloha_Click"))
+                main.Form.Dispose()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AlohaSaveRewritesTheBatchFileAndPointsTheWatchdogAtIt()
+        MainForm.OnUiThread(
+            Sub()
+                Dim batch As String = ProgramBase & "AlohaOrderOnline.bat"
+                File.WriteAllText(batch, "SET TERM=1" & vbCrLf & "START /WAIT %LOCALDIR%\BIN\IBER.EXE" & vbCrLf & "REM end" & vbCrLf)
+                Dim main As MainForm = LogIn("GENERAL/POS=ALOHAINT", "ALOHAINT/TERMID=7", "ALOHAINT/ALOHATYPE=QUICK")
+                Assert.EndsWith(": Changes saved to " & AppSettings.SecureConfigurationPath(), main.Click("cmdSave_Click").Single())
+                Assert.Equal({"SET TERM=7", "START /WAIT %LOCALDIR%\BIN\IBERQS.EXE /DEBUG_COM /DEBUG_COM_DEV", "REM end"}, File.ReadAllLines(batch))
+                Assert.Equal({"[WATCHDOG]", "SYRERIOCMD=" & batch}, File.ReadAllLines(Path.Combine(Folder, "WATCHDOG.INI")))
+                Assert.Equal("QUICK", AppSettings.Open("secret").GetValue("ALOHAINT", "ALOHATYPE"))
+                File.Delete(batch)
+                main.Form.Dispose()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DinerwareListsFillFromItsDatabaseAndAConfirmedChoiceCopiesTheId()
+        MainForm.OnUiThread(
+            Sub()
+                Dim db As String = Path.Combine(Folder, "dinerware.db")
+                File.Delete(db)
+                Using connection As New OdbcConnection("Driver={SQL Server};Database=" & db)
+                    connection.Open()
+                    For Each statement As String In File.ReadAllText(Path.Combine(Folder, "dinerware.sql")).Split(";"c).Where(Function(s) s.Trim() <> "")
+                        Call New OdbcCommand(statement, connection).ExecuteNonQuery()
+                    Next
+                End Using
+                Using brain As RegistryKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Dinerware\Dinerware 2.8\Brain")
+                    brain.SetValue("Server Name", "(local)")
+                    brain.SetValue("Database", db)
+                    brain.SetValue("Use Trusted Authentication", 1)
+                End Using
+                Dim webConfig As String = ProgramBase & "DinerwareService/Web.Config"
+                Directory.CreateDirectory(Path.GetDirectoryName(webConfig))
+                File.WriteAllText(webConfig, "<configuration><connectionStrings><add name=""Dinerware"" connectionString="""" /></connectionStrings></configuration>")
+
+                Dim main As MainForm = LogIn("GENERAL/POS=DINERWARE", "DINERWARE/MENU_EXTRACTION_SCREEN_CATEGORIES=5")
+                Assert.Equal({"Config Password: "}, main.Shown)
+                Assert.EndsWith(" - Dinerware", main.Form.Text)
+                Assert.Equal({"Internet Orders, # 7", "Manager, # 1"}, CType(main("cbDinerwareUsers"), ComboBox).Items.Cast(Of Object)().Select(Function(i) CStr(i.DisplayName)))
+                Assert.Equal(2, main("cbDinerwareCashTender").Items.Count)
+                Dim categories As CheckedListBox = main("clbDinerwareScreenCats")
+                Assert.Equal({"Burgers ; ACTIVE, # 3", "Specials ; NOT ACTIVE, # 5"}, categories.Items.Cast(Of Object)().Select(Function(i) CStr(i.DisplayName)))
+                Assert.Equal({1}, categories.CheckedIndices.Cast(Of Integer)())
+                Assert.Contains("connectionString=""Server=(local);Database=" & db & ";Trusted_Connection=Yes;""", File.ReadAllText(webConfig))
+
+                Assert.Equal({"Change Value?: Are you sure you want to change this value?"}, main.Run(Sub() main("cbDinerwareUsers").SelectedIndex = 0))
+                Assert.Equal("7", main("txtDinerwareSysUser").Text)
+                main.Form.Dispose()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MicrosTestShowsTheDriversMessageOrSuccess()
+        MainForm.OnUiThread(
+            Sub()
+                Dim main As New MainForm
+                main("tbM3700DBName").Text = Path.Combine(Folder, "micros.db")
+                main("rbMicrosDB4").Checked = True
+                Dim failed As String = main.Click("btnTestMicrosDBConn_Click").Single()
+                Assert.StartsWith("Connection Test Failed!: ", failed)
+                Assert.Contains("Adaptive Server Anywhere 9.0", failed)
+
+                main("rbMicrosDB5").Checked = True
+                Assert.EndsWith(": RES 5 Connection Succeeded!", main.Click("btnTestMicrosDBConn_Click").Single())
                 main.Form.Dispose()
             End Sub)
     End Sub
