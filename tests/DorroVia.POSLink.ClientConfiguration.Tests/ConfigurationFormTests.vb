@@ -10,10 +10,9 @@ Imports Xunit
 ''' </summary>
 Public Class ConfigurationFormTests
 
+    ' The program names its files as this base directory plus a name; under the test runner the base
+    ' lacks the final separator, so the files it reads are named the same way, where it looks.
     Private Shared ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
-    ' The program names its files as the base directory plus a name, which under the test runner
-    ' lacks the final separator: the files it reads are put where it looks.
-    Private Shared ReadOnly ProgramBase As String = AppDomain.CurrentDomain.BaseDirectory
 
     ''' <summary>
     ''' unixODBC reads its drivers and DSNs from this folder: the SQLite ODBC driver under the name
@@ -168,7 +167,7 @@ Public Class ConfigurationFormTests
     Public Sub AlohaSaveRewritesTheBatchFileAndPointsTheWatchdogAtIt()
         MainForm.OnUiThread(
             Sub()
-                Dim batch As String = ProgramBase & "AlohaOrderOnline.bat"
+                Dim batch As String = Folder & "AlohaOrderOnline.bat"
                 File.WriteAllText(batch, "SET TERM=1" & vbCrLf & "START /WAIT %LOCALDIR%\BIN\IBER.EXE" & vbCrLf & "REM end" & vbCrLf)
                 Dim main As MainForm = LogIn("GENERAL/POS=ALOHAINT", "ALOHAINT/TERMID=7", "ALOHAINT/ALOHATYPE=QUICK")
                 Assert.EndsWith(": Changes saved to " & AppSettings.SecureConfigurationPath(), main.Click("cmdSave_Click").Single())
@@ -197,7 +196,7 @@ Public Class ConfigurationFormTests
                     brain.SetValue("Database", db)
                     brain.SetValue("Use Trusted Authentication", 1)
                 End Using
-                Dim webConfig As String = ProgramBase & "DinerwareService/Web.Config"
+                Dim webConfig As String = Folder & "DinerwareService/Web.Config"
                 Directory.CreateDirectory(Path.GetDirectoryName(webConfig))
                 File.WriteAllText(webConfig, "<configuration><connectionStrings><add name=""Dinerware"" connectionString="""" /></connectionStrings></configuration>")
 
