@@ -33,7 +33,8 @@ Public Class PollingClient
         For Each d In {Install, Orders, PubDir}
             Directory.CreateDirectory(d)
         Next
-        For Each f In Directory.GetFiles(Path.Combine(Root, "bin"))
+        ' the programs' logs of earlier runs stay behind
+        For Each f In Directory.GetFiles(Path.Combine(Root, "bin")).Where(Function(name) Not name.EndsWith(".log"))
             File.Copy(f, Path.Combine(Install, Path.GetFileName(f)))
         Next
         For Each f In Directory.GetFiles(Path.Combine(Root, "stubs", "Aloha"), "*", SearchOption.AllDirectories)
@@ -56,7 +57,7 @@ Public Class PollingClient
             settings.SetValue("ALOHAINT", key.Split("="c)(0), key.Split("="c)(1))
         Next
         Assert.True(settings.Save(), settings.LastErrorMessage)
-        File.Copy(AppSettings.SecureConfigurationPath(), Path.Combine(Install, "SecureConfiguration.scfg"))
+        File.Copy(AppSettings.SecureConfigurationPath(), Path.Combine(Install, "SecureConfiguration.scfg"), True)
 
         If providerType Is Nothing Then
             Try

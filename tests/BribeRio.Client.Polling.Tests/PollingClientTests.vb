@@ -47,6 +47,16 @@ Public Class PollingClientTests
     End Sub
 
     <Fact>
+    Public Sub PosMenuAnswersTheMenuExtractedFromThePosData()
+        Dim doc = Reply(client, "<POSREQUEST><POSMENU>ALL</POSMENU></POSREQUEST>")
+
+        Assert.Equal("STOREMENU", doc.DocumentElement.Name)
+        Dim burger = CType(doc.SelectSingleNode("/STOREMENU/MENUITEMS/MENUITEM[@ITEMID='1001']"), XmlElement)
+        Assert.Equal("Cheeseburger", burger.GetAttribute("LONGDESC"))
+        Assert.Equal("8.5", burger.GetAttribute("PRICE"))
+    End Sub
+
+    <Fact>
     Public Sub OrderIsPlacedAndTheSameOrderIdIsAnsweredFromMemory()
         Dim first = PlaceOrder(client, "ORDERID=""5001"" EXTCHECKID=""WEB5001""", FriesAndSoda)
         Assert.Equal("0", first.GetAttribute("SYSTEMERRORS"))
@@ -115,19 +125,15 @@ Public Class PollingClientTests
 
     <Fact>
     Public Sub SplitCheckMovesAnEntryToANewCheck()
-        ' a program of its own: the provider passes the check's table number where the POS takes an
-        ' open table's ID, which agree for the first table the POS opens
-        Using installation As New PollingClient()
-            Dim placed = PlaceOrder(installation, "ORDERID=""5006"" EXTCHECKID=""WEB5006"" TABLENUMBER=""1""", FriesAndSoda)
-            Dim soda = CType(placed.SelectSingleNode("GETCHECKDETAILS/CHECK/ENTRIES/ENTRY[@ITEMID='1004']"), XmlElement)
+        Dim placed = PlaceOrder(client, "ORDERID=""5006"" EXTCHECKID=""WEB5006"" TABLENUMBER=""3""", FriesAndSoda)
+        Dim soda = CType(placed.SelectSingleNode("GETCHECKDETAILS/CHECK/ENTRIES/ENTRY[@ITEMID='1004']"), XmlElement)
 
-            Dim doc = Reply(installation, "<POSREQUEST><SPLITCHECK INTCHECKID=""" & InternalCheckId(placed) & """ LOGINEMPLOYEE=""101""><ENTRY ID=""" & soda.GetAttribute("ID") & """/></SPLITCHECK></POSREQUEST>")
+        Dim doc = Reply(client, "<POSREQUEST><SPLITCHECK INTCHECKID=""" & InternalCheckId(placed) & """ LOGINEMPLOYEE=""101""><ENTRY ID=""" & soda.GetAttribute("ID") & """/></SPLITCHECK></POSREQUEST>")
 
-            Dim checks = doc.SelectNodes("/POSRESPONSE/SPLITCHECK/GETCHECKDETAILS")
-            Assert.Equal(2, checks.Count)
-            Assert.Equal("French Fries", checks(0).SelectSingleNode("CHECK/ENTRIES/ENTRY/@DISP_NAME").Value)
-            Assert.Equal("Soda", checks(1).SelectSingleNode("CHECK/ENTRIES/ENTRY/@DISP_NAME").Value)
-        End Using
+        Dim checks = doc.SelectNodes("/POSRESPONSE/SPLITCHECK/GETCHECKDETAILS")
+        Assert.Equal(2, checks.Count)
+        Assert.Equal("French Fries", checks(0).SelectSingleNode("CHECK/ENTRIES/ENTRY/@DISP_NAME").Value)
+        Assert.Equal("Soda", checks(1).SelectSingleNode("CHECK/ENTRIES/ENTRY/@DISP_NAME").Value)
     End Sub
 
     <Fact>
