@@ -22,7 +22,8 @@ Public Class MenuExtractorTests
     Public Sub New()
         Directory.CreateDirectory(Install)
         Directory.CreateDirectory(Data)
-        For Each f In Directory.GetFiles(Path.Combine(Root, "bin"))
+        ' the programs' logs of earlier runs stay behind
+        For Each f In Directory.GetFiles(Path.Combine(Root, "bin")).Where(Function(name) Not name.EndsWith(".log"))
             File.Copy(f, Path.Combine(Install, Path.GetFileName(f)))
         Next
         For Each f In Directory.GetFiles(Path.Combine(Root, "stubs", "Aloha", "DATA"))
