@@ -73,8 +73,7 @@ Friend Class frmMain
                 End If
                 If StrComp(thisCmd(0), "ALOHAPATH", CompareMethod.Text) = 0 Then
                     ' Only the first word is kept, so this path cannot contain spaces.
-                    ' Backslashes become the platform's separator, as callers write "%IBERDIR%\data\".
-                    gloDatabasePath = thisCmd(1).Replace("\", IO.Path.DirectorySeparatorChar)
+                    gloDatabasePath = thisCmd(1)
                 End If
                 If StrComp(thisCmd(0), "SUBSCRIBERID", CompareMethod.Text) = 0 Then
                     gloSubscriberID = thisCmd(1)
