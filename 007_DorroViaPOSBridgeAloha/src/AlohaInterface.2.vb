@@ -401,6 +401,38 @@ Partial Public Class AlohaInterface : Implements IDisposable
 
 
     ''' <summary>
+    ''' Every table that some employee holds open. A failure returns the tables found so far; the
+    ''' caller disposes each one.
+    ''' </summary>
+    Public Function GetTables(ByVal feedback As DorroVia.Common.InfrastructureServices.Log4Net.IReport) As List(Of AlohaIntTable)
+
+        feedback.ReportDebug(25, "AlohaInterface.GetTables()", False)
+
+        Dim tables As New List(Of AlohaIntTable)
+
+        Try
+            Dim alohaEmps As AlohaEmployees = New AlohaInterface.AlohaEmployees(IberDepot.GetEnum(AlohaType.INTERNAL_EMPLOYEES))
+            If Not IsNothing(alohaEmps) Then
+                ' For every employee enumerated in the systemwide list
+                For Each alohaEmp As AlohaInterface.AlohaEmployee In alohaEmps
+                    ' Enumerate the open tables for the employee
+                    Dim openTables As AlohaInterface.AlohaIntTables = alohaEmp.OpenTables
+                    For Each openTable As AlohaInterface.AlohaIntTable In openTables
+                        tables.Add(openTable)
+                    Next
+                    openTables.Dispose()
+                Next
+                alohaEmps.Dispose()
+            End If
+        Catch ex As Exception
+            feedback.ReportEx(ex)
+        End Try
+
+        Return tables
+    End Function
+
+
+    ''' <summary>
     ''' Returns the internal ID (AlohaIntTable.ID) of the open table holding the check, not its
     ''' TABLEDEF_ID as AlohaCheck.TableID does. Returns 0 when no open table holds the check or the
     ''' scan fails.

@@ -45,6 +45,8 @@ Public Class AlohaPOSBridgeProvider
                 Return GetOpenChecksOnTable(xmlRequest, feedback)
             ElseIf xmlRequest.Contains("GETCLOSEDCHECKS") Then
                 Return GetClosedChecks(xmlRequest, feedback)
+            ElseIf xmlRequest.Contains("GETTABLES") Then
+                Return GetTables(xmlRequest, feedback)
             Else
                 ' Only the split and add-check paths set this, so only they are followed by a
                 ' terminal logout in Finally, even when they throw; the read-only queries leave
@@ -286,6 +288,42 @@ Public Class AlohaPOSBridgeProvider
                 Dim el As XmlElement = xdoc.CreateElement("INTCHECKID")
                 openChecksEl.AppendChild(el)
                 el.InnerText = checkId.ToString
+            Next
+
+            Return xdoc.OuterXml()
+        Catch ex As Exception
+            feedback.ReportEx(ex)
+        Finally
+            If (aloha IsNot Nothing) Then
+                aloha.Dispose()
+            End If
+        End Try
+        Return String.Empty
+    End Function
+
+
+    Private Shared Function GetTables(requestXml As String, feedback As IReport) As String
+        Dim aloha As AlohaInterface = Nothing
+
+        Try
+            Dim xdoc As XmlDocument = New XmlDocument()
+            Dim tablesEl As XmlElement
+
+            xdoc.LoadXml(requestXml)
+
+            tablesEl = xdoc.SelectSingleNode(String.Format("//{0}", "GETTABLES"))
+
+            aloha = New AlohaInterface(False)
+
+            ' One TABLE per open table is appended into the request element itself.
+            For Each table As AlohaInterface.AlohaIntTable In aloha.GetTables(feedback)
+                Dim el As XmlElement = xdoc.CreateElement("TABLE")
+                tablesEl.AppendChild(el)
+                el.SetAttribute("ID", table.ID.ToString)
+                el.SetAttribute("TABLEDEF_ID", table.TabledefId.ToString)
+                el.SetAttribute("NAME", table.Name)
+                el.SetAttribute("NUM_GUESTS", table.Guests.ToString)
+                table.Dispose()
             Next
 
             Return xdoc.OuterXml()

@@ -1505,7 +1505,7 @@ ErrorHandler:
 
 
     ''' <summary>
-    ''' Applies a payment from the ADDTENDER list and polls the POS until it is approved, declined
+    ''' Applies each payment of the ADDTENDER list and polls the POS until it is approved, declined
     ''' or timed out.
     ''' </summary>
     Public Function processAddTenders(ByVal addList As XmlNodeList, ByVal paymentMsg As String) As Boolean
@@ -1581,14 +1581,13 @@ ErrorHandler:
             processTender = False
             While processTender = False
                 payStatus = gloAlohaCmd.GetPaymentStatus(gloInterfaceCredentials.COMTermID, returnCode)
-                ' Each handled status returns, so the loop never gets past the first ADDTENDER in
-                ' the list.
+                ' Each handled status leaves the status loop, and the next ADDTENDER is applied.
                 Select Case payStatus
                     Case 1
                         reportDebug(4, "Payment Approved")
                         ' Only the last four characters of cardID go into the message.
                         paymentMsg = "Payment: " & LookupTenderDescription(tenderID) & " *****" & Right(cardID, 4)
-                        Return processAddTenders
+                        Exit While
                     Case 0
                         ' Status 0 is polled every 10 seconds, and the counter counts seconds.
                         ' With gloPaymentApprovalTimeOut = 30 there are three waits, about 31
@@ -1604,7 +1603,7 @@ ErrorHandler:
                             Me.TenderErrors = Me.TenderErrors + 1
                             reportErr(1000, "Payment Approval Timeout", 0, "", 0, EventLogEntryType.Error)
                             PrintPaymentDeclinedMsg(tenderID, cardID)
-                            Return processAddTenders
+                            Exit While
                         End If
                     Case -1
                         ' As with a timeout, a decline is counted and printed while the function
@@ -1612,7 +1611,7 @@ ErrorHandler:
                         Me.TenderErrors = Me.TenderErrors + 1
                         reportErr(1001, "Payment NOT Approved", 0, "", 0, EventLogEntryType.Warning)
                         PrintPaymentDeclinedMsg(tenderID, cardID)
-                        Return processAddTenders
+                        Exit While
                 End Select
             End While
         Next
@@ -1675,7 +1674,7 @@ ApplyCardErrorHandler:
                 On Error Resume Next
             Else
                 reportDebug(4, "No Comp Amount Found - Getting Check Total.")
-                gloAlohaCmd.GetCheckBalance(gloInterfaceCredentials.COMTermID, intCheckID)
+                amt = gloAlohaCmd.GetCheckBalance(gloInterfaceCredentials.COMTermID, intCheckID)
             End If
 
             On Error GoTo ApplyCompErrorHandler

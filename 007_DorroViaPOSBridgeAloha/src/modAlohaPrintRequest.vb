@@ -3,12 +3,14 @@ Imports System.Xml
 Module modAlohaPrintRequest
 
     ''' <summary>
-    ''' The result of each processPrintRequest is not checked, so a failed request does not stop the
-    ''' ones after it. This handler only covers errors in finding or walking the list.
+    ''' A failed request does not stop the ones after it: each gets a PRINTREQUEST in the response
+    ''' with its PRINTERID and SYSTEMERRORS (1 when it failed). This handler only covers errors in
+    ''' finding or walking the list.
     ''' </summary>
     Public Function processPrintRequests(ByRef printRequestsElem As XmlElement) As Boolean
         On Error GoTo Err_Section
         Dim printRequestElem As XmlElement
+        Dim printResponseElem As XmlElement
         Dim printRequestList As XmlNodeList
         Dim loopCount As Integer
         ' Matches PRINTREQUEST elements at any depth below the given element, not only direct
@@ -16,7 +18,10 @@ Module modAlohaPrintRequest
         printRequestList = printRequestsElem.GetElementsByTagName("PRINTREQUEST")
         For loopCount = 0 To printRequestList.Count - 1
             printRequestElem = printRequestList.Item(loopCount)
-            processPrintRequest(printRequestElem)
+            printResponseElem = gloPOSResponse.CreateElement("PRINTREQUEST")
+            printResponseElem.SetAttribute("PRINTERID", printRequestElem.GetAttribute("PRINTERID"))
+            printResponseElem.SetAttribute("SYSTEMERRORS", IIf(processPrintRequest(printRequestElem), 0, 1))
+            gloPOSResponseElem.AppendChild(printResponseElem)
         Next
         Return True
 

@@ -107,7 +107,20 @@ Public Class AddCheckTests
     End Sub
 
     <Fact>
-    Public Sub AddComp_AppliesTheComp()
+    Public Sub TwoTenders_BothApplied_CheckClosed()
+        Using site As New AlohaSite()
+            ' 5.90 and 8% tax: 6.37
+            Dim reply = site.Submit(Order("", "<ITEMREQUESTS>" & Fries & "</ITEMREQUESTS><PAYMENTREQUESTS><ADDTENDER TENDERID=""1"" AMOUNT=""3.00""/>" &
+                                          "<ADDTENDER TENDERID=""20"" AMOUNT=""3.37"" CARDID=""4111111111111111"" EXPDATE=""1299""/></PAYMENTREQUESTS>"))
+            Assert.Equal("0", AddCheck(reply).GetAttribute("TENDERERRORS"))
+            Assert.Equal({"1:3.00", "20:3.37"}, reply.SelectNodes("//GETCHECKDETAILS/CHECK/PAYMENTS/PAYMENT").Cast(Of XmlElement).Select(
+                         Function(p) p.GetAttribute("TENDERID") & ":" & CDbl(p.GetAttribute("AMOUNT")).ToString("0.00")))
+            Assert.NotEmpty(reply.SelectSingleNode("//GETCHECKDETAILS/CHECK/@CLOSETIME").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddComp_AppliesTheComp_WithoutAmountTheBalance()
         Using site As New AlohaSite()
             Dim reply = site.Submit(Order("", "<ITEMREQUESTS>" & Fries & "</ITEMREQUESTS><PAYMENTREQUESTS><ADDCOMP COMPID=""2""/></PAYMENTREQUESTS>"))
             Assert.Equal("0", AddCheck(reply).GetAttribute("TENDERERRORS"))
@@ -115,6 +128,13 @@ Public Class AddCheckTests
             Dim comp = DirectCast(reply.SelectSingleNode("//GETCHECKDETAILS/CHECK/COMPS/COMP"), XmlElement)
             Assert.Equal({"2", "0.59"}, {comp.GetAttribute("COMPTYPE_ID"), CDbl(comp.GetAttribute("AMOUNT")).ToString("0.00")})
             Assert.Equal("5.31", reply.SelectSingleNode("//GETCHECKDETAILS/CHECK/@SUBTOTAL").Value)
+        End Using
+        Using site As New AlohaSite()
+            ' 6.37 less 3.00 paid, then 1.00 off: 4.90 and 0.39 tax less 3.00 leaves 2.29
+            Dim reply = site.Submit(Order("", "<ITEMREQUESTS>" & Fries & "</ITEMREQUESTS><PAYMENTREQUESTS><ADDTENDER TENDERID=""1"" AMOUNT=""3.00""/>" &
+                                          "<ADDCOMP COMPID=""1"" AMOUNT=""1.00""/><ADDCOMP COMPID=""1""/></PAYMENTREQUESTS>"))
+            Assert.Equal({"1.00", "2.29"}, reply.SelectNodes("//GETCHECKDETAILS/CHECK/COMPS/COMP").Cast(Of XmlElement).Select(
+                         Function(c) CDbl(c.GetAttribute("AMOUNT")).ToString("0.00")))
         End Using
     End Sub
 
@@ -163,8 +183,10 @@ Public Class AddCheckTests
     <Fact>
     Public Sub SubmitPrintJobs_EachRequestToItsPrinters_ElseMessagePrinter()
         Using site As New AlohaSite("ALOHAINT/MSGPRINTERID=3")
-            site.Provider().SubmitPrintJobs("<PRINTREQUESTS><PRINTREQUEST PRINTERID=""1,2""><PRINTLINE>Hello</PRINTLINE><PRINTLINE>World</PRINTLINE></PRINTREQUEST>" &
-                                            "<PRINTREQUEST><PRINTCENTERED>To all</PRINTCENTERED></PRINTREQUEST></PRINTREQUESTS>", site.Feedback)
+            Dim reply As New XmlDocument
+            reply.LoadXml(site.Provider().SubmitPrintJobs("<PRINTREQUESTS><PRINTREQUEST PRINTERID=""1,2""><PRINTLINE>Hello</PRINTLINE><PRINTLINE>World</PRINTLINE></PRINTREQUEST>" &
+                                            "<PRINTREQUEST><PRINTCENTERED>To all</PRINTCENTERED></PRINTREQUEST></PRINTREQUESTS>", site.Feedback))
+            Assert.Equal({"1,2:0", ":0"}, reply.SelectNodes("/POSRESPONSE/PRINTREQUEST").Cast(Of XmlElement).Select(Function(p) p.GetAttribute("PRINTERID") & ":" & p.GetAttribute("SYSTEMERRORS")))
             Assert.Equal({"Hello", "World"}, Printed(site, 1).Single())
             Assert.Equal({"Hello", "World"}, Printed(site, 2).Single())
             Assert.Equal({"To all"}, Printed(site, 3).Single())

@@ -82,6 +82,17 @@ Public Class ProviderJobsTests
     End Sub
 
     <Fact>
+    Public Sub GetTables_EveryOpenTable_OpensNothing()
+        Using site As New AlohaSite()
+            Dim checks = {OpenCheck(site, 1, 1003), OpenCheck(site, 2, 1003)}
+            Dim tables = site.Submit("<POSRESPONSE><GETTABLES /></POSRESPONSE>").SelectNodes("/POSRESPONSE/GETTABLES/TABLE").Cast(Of XmlElement).ToList()
+            Assert.Equal({"1:T1:2", "2:T2:2"}, tables.Select(Function(t) t.GetAttribute("TABLEDEF_ID") & ":" & t.GetAttribute("NAME") & ":" & t.GetAttribute("NUM_GUESTS")))
+            Assert.NotEqual(tables(0).GetAttribute("ID"), tables(1).GetAttribute("ID"))
+            Assert.Equal(checks, CheckIds(site.Submit("<POSRESPONSE><GETOPENCHECKSONTABLE TABLENUMBER=""0""/></POSRESPONSE>")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GetClosedChecks_OnlyClosedOnes()
         Using site As New AlohaSite()
             Dim paid = OpenCheck(site, 1, 1003)
