@@ -59,11 +59,11 @@ Friend Class frmMain
                 End If
                 If StrComp(thisCmd(0), "XMLPATH", CompareMethod.Text) = 0 Then
                     ' Takes everything after the first space, so the path may contain spaces. For
-                    ' example, the piece "XMLPATH C:\My Dir\ " yields "C:\My Dir\ ", trailing
-                    ' space included. On Windows a path cannot contain "/" because the line was split on it.
+                    ' example, the piece "XMLPATH C:\My Dir\ " yields "C:\My Dir\", the space before
+                    ' the next switch dropped. On Windows a path cannot contain "/" because the line was split on it.
                     Dim str As String = thisArray(idx)
                     Dim thispath As String = str.Substring(str.IndexOf(" ") + 1)
-                    gloXMLOutputPath = thispath
+                    gloXMLOutputPath = thispath.TrimEnd()
                 End If
                 If StrComp(thisCmd(0), "XMLFULLPATH", CompareMethod.Text) = 0 Then
                     Dim str As String = thisArray(idx)

@@ -107,6 +107,14 @@ Public Class MenuExtractorTests
     End Sub
 
     <Fact>
+    Public Sub XmlPathWritesTheDatedFileInThatFolder()
+        Dim outDir = Path.Combine(Folder, "out")
+        Directory.CreateDirectory(outDir)
+        Assert.True(Start("/S /XMLPATH " & outDir & "/ /ALOHAPATH " & Data & "/", only:=True).WaitForExit(60000), "still running")
+        Assert.Equal({"STOREMENU_03142025.xml"}, Directory.GetFiles(outDir).Select(AddressOf Path.GetFileName))
+    End Sub
+
+    <Fact>
     Public Sub MenuFilterKeepsTheListedMenusAndTheirItems()
         Dim menu = Extract("/MENUFILTER 2")
         Assert.Equal("2", Values(menu, "MENUS/MENU", "MENUID"))
