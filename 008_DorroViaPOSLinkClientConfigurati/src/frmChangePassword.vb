@@ -52,9 +52,9 @@ Friend Class frmChangePassword
                m_passwordChanged = True
                m_newPassword = Me.txtPassword.Text
 
-               ' Hidden, not closed, so the caller can still read PasswordChanged and
-               ' NewPassword; on a mismatch the form stays open.
-               Me.Hide()
+               ' Ends the dialog, which hides it but does not close it, so the caller can still
+               ' read PasswordChanged and NewPassword; on a mismatch the form stays open.
+               Me.DialogResult = System.Windows.Forms.DialogResult.OK
 
            End If
 

@@ -62,6 +62,7 @@ Public Class ConfigurationFormTests
                 Assert.Equal({"Set Config Password: ", "Change Password: Blank Password Is Disallowed!", "Set Config Password: ", "Set Config Password: "}, shown)
                 Assert.True(AppSettings.Open("secret").IsValid)
                 Assert.True(main("SSTab1").Visible)
+                Assert.True(main.Form.Enabled)
                 main.Form.Dispose()
             End Sub)
     End Sub
@@ -149,6 +150,8 @@ Public Class ConfigurationFormTests
                 Assert.EndsWith(": New Password Saved", shown.Last())
                 Assert.True(AppSettings.Open("newer").IsValid)
                 Assert.False(AppSettings.Open("secret").IsValid)
+                ' the dialog ended, the main form takes input again
+                Assert.True(main.Form.Enabled)
                 main.Form.Dispose()
             End Sub)
     End Sub
