@@ -2,10 +2,24 @@ Module modWatchDogFuncs
 
     ''' <summary>
     ''' The polling client this service started last. Under Mono every Mono program's process name
-    ''' reads "mono-sgen", so the name test alone never finds a running client there.
+    ''' reads "mono-sgen", so there a running client is known by its command line (RunsPollingClient).
     ''' </summary>
     Private pollingClient As Process
     Private monitorLock As New Object
+
+    ''' <summary>
+    ''' True when the process is the runtime running BribeRio.Client.Polling.exe, as its command line
+    ''' (/proc/id/cmdline on Linux, arguments separated by NUL) names it.
+    ''' </summary>
+    Private Function RunsPollingClient(ByVal theProcess As Process) As Boolean
+        Try
+            If Not theProcess.ProcessName.StartsWith("mono", StringComparison.OrdinalIgnoreCase) Then Return False
+            Dim args() As String = IO.File.ReadAllText("/proc/" & theProcess.Id & "/cmdline").Split(ChrW(0))
+            Return args.Any(Function(arg) String.Equals(IO.Path.GetFileName(arg), "BribeRio.Client.Polling.exe", StringComparison.OrdinalIgnoreCase))
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
 
     ''' <summary>
     ''' Writes the entry to the event log logName under the source appName, creating the source
@@ -39,7 +53,7 @@ Module modWatchDogFuncs
                 If pollingClient IsNot Nothing AndAlso Not pollingClient.HasExited Then Exit Sub
                 processList = Process.GetProcesses()
                 For i = 0 To processList.Length - 1
-                    If String.Equals(processList(i).ProcessName.Trim.ToUpper(), "BRIBERIO.CLIENT.POLLING") Then Exit Sub
+                    If String.Equals(processList(i).ProcessName.Trim.ToUpper(), "BRIBERIO.CLIENT.POLLING") OrElse RunsPollingClient(processList(i)) Then Exit Sub
                 Next
                 WriteToEventLog("Starting SyreRio Polling Client", "SyreRio WatchDog", EventLogEntryType.Warning, "SyreRio")
                 pollingClient = Process.Start(IO.Path.Combine(My.Application.Info.DirectoryPath, "BribeRio.Client.Polling.exe"))

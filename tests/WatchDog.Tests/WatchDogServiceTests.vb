@@ -14,7 +14,7 @@ Public Class WatchDogServiceTests
     Private ReadOnly inst As String = Path.Combine(root, "bin")
     Private ReadOnly lockFile As String = Path.Combine(root, "watchdog.lock")
 
-    Private Sub StartService(ByVal noStartupDelay As Boolean)
+    Private Sub StartService(ByVal noStartupDelay As Boolean, Optional ByVal clientRunning As Boolean = False)
         Directory.CreateDirectory(inst)
         Dim built As String = AppDomain.CurrentDomain.BaseDirectory
         For Each f In {"WatchDog.exe", "BribeRio.Common.dll"}
@@ -25,6 +25,10 @@ Public Class WatchDogServiceTests
         Dim result = New Microsoft.CSharp.CSharpCodeProvider().CompileAssemblyFromSource(options,
             "class P { static void Main() { System.IO.File.AppendAllText(System.AppDomain.CurrentDomain.BaseDirectory + ""started.txt"", System.Diagnostics.Process.GetCurrentProcess().Id + ""\n""); System.Threading.Thread.Sleep(60000); } }")
         Assert.Empty(result.Errors)
+        If clientRunning Then
+            Process.Start(New ProcessStartInfo("mono", Path.Combine(inst, "BribeRio.Client.Polling.exe")) With {.UseShellExecute = False})
+            WaitFor(Function() Started().Length = 1)
+        End If
         Dim start As New ProcessStartInfo("mono-service", "-l:" & lockFile & " -d:" & root & " " & Path.Combine(inst, "WatchDog.exe")) With {.UseShellExecute = False}
         start.EnvironmentVariables("MONO_EVENTLOG_TYPE") = "local:" & Path.Combine(root, "eventlog")
         Process.Start(start).WaitForExit()
@@ -96,6 +100,17 @@ Public Class WatchDogServiceTests
         Process.GetProcessById(CInt(Started()(0))).Kill()
         WaitFor(Function() Started().Length = 2, 5)
         Assert.Equal(2, Entries().Where(Function(e) e.Item2 = "Starting SyreRio Polling Client").Count())
+        StopService()
+    End Sub
+
+    <Fact>
+    Public Sub CheckStartsNoSecondClientBesideOneAlreadyRunning()
+        StartService(True, clientRunning:=True)
+        WaitFor(Function() Logged("Starting WatchDog - No Startup Delay") IsNot Nothing)
+        ' The first check and two more, 2 s apart.
+        Threading.Thread.Sleep(4500)
+        Assert.Single(Started())
+        Assert.Null(Logged("Starting SyreRio Polling Client"))
         StopService()
     End Sub
 
