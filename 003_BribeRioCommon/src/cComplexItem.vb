@@ -135,8 +135,8 @@ Public Class cMenuItems
         Dim currMenuItemsElem As XmlElement = currDoc.CreateElement("MENUITEMS")
         Dim currMenuItem As cMenuItem
         For Each currMenuItem In MenuItems
-            ' Items with no modifiers are left out of the output.
-            If currMenuItem.MenuItemModifiers.Count > 0 Then
+            ' Unless the caller passes False, items with no modifiers are left out of the output.
+            If Not onlyWithModifierGroupa OrElse currMenuItem.MenuItemModifiers.Count > 0 Then
                 currMenuItemsElem.AppendChild(currMenuItem.getMenuItemElem(currDoc))
             End If
         Next
@@ -192,7 +192,7 @@ Public Class cModifier
         Dim modElem As XmlElement = currDoc.CreateElement("MODIFIER")
         modElem.SetAttribute("ITEMID", ItemID.ToString)
         If withAltItemID Then
-            modElem.SetAttribute("ALTITEMID", ItemID.ToString)
+            modElem.SetAttribute("ALTITEMID", AltItemID.ToString)
         End If
         ' Zero prices are omitted; reading an absent PRICE yields 0 again, so they round-trip.
         If Price > 0 Then

@@ -37,6 +37,11 @@ Public Class ComplexItemTests
 
         Dim again As New cMenuItems(written)
         Assert.Equal(2, CType(again.MenuItems("1001"), cMenuItem).MenuItemModifiers.Count)
+
+        ' Passing False for the only-with-modifiers option writes the soda too.
+        Dim all As XmlElement = items.getMenuItemsElem(New XmlDocument, False)
+        Assert.Equal(2, all.ChildNodes.Count)
+        Assert.Equal("1002", CType(all.ChildNodes(1), XmlElement).GetAttribute("ITEMID"))
     End Sub
 
     <Fact>
@@ -56,6 +61,14 @@ Public Class ComplexItemTests
         Assert.Equal(1.25, CDbl(CType(mods(0), XmlElement).GetAttribute("PRICE")))
         ' A zero price is not written.
         Assert.False(CType(mods(1), XmlElement).HasAttribute("PRICE"))
+
+        ' With the alt-ID option, a changed alternate item ID is written as ALTITEMID.
+        Dim sides As cModifierGroup = groups.ModifierGroups("10")
+        CType(sides.Modifiers("2001"), cModifier).AltItemID = 2101
+        Dim altMods As XmlNodeList = sides.getModifierGroupElem(New XmlDocument, True).GetElementsByTagName("MODIFIER")
+        Assert.Equal("2001", CType(altMods(0), XmlElement).GetAttribute("ITEMID"))
+        Assert.Equal("2101", CType(altMods(0), XmlElement).GetAttribute("ALTITEMID"))
+        Assert.Equal("2002", CType(altMods(1), XmlElement).GetAttribute("ALTITEMID"))
     End Sub
 
 End Class
