@@ -78,8 +78,11 @@ Public Class cMenuItem
             Dim currModGroup As XmlElement
             Dim currItem As cModifierGroup
             For Each currModGroup In ModGroupsList
-                currItem = New cModifierGroup(currModGroup)
-                MenuItemModifiers.Add(currItem, currItem.ID.ToString)
+                Try
+                    currItem = New cModifierGroup(currModGroup)
+                    MenuItemModifiers.Add(currItem, currItem.ID.ToString)
+                Catch ex As Exception
+                End Try
             Next
         Catch ex As Exception
         End Try
@@ -122,10 +125,13 @@ Public Class cMenuItems
             If MenuItemsList.Count > 0 Then
                 Dim currMenuItem As XmlElement
                 For Each currMenuItem In MenuItemsList
-                    currItem = New cMenuItem(currMenuItem)
-                    ' Keyed by the ID text, so a repeated ID throws; the Catch then ends loading,
-                    ' keeping the items already added.
-                    MenuItems.Add(currItem, currItem.MenuItemID.ToString)
+                    Try
+                        currItem = New cMenuItem(currMenuItem)
+                        ' Keyed by the ID text, so a repeated ID throws; that item is skipped and
+                        ' loading goes on with the next.
+                        MenuItems.Add(currItem, currItem.MenuItemID.ToString)
+                    Catch ex As Exception
+                    End Try
                 Next
             End If
         Catch ex As Exception
@@ -292,10 +298,13 @@ Public Class cModifierGroup
                 Dim currModifier As XmlElement
                 Dim currItem As cModifier
                 For Each currModifier In ModifiersList
-                    currItem = New cModifier(currModifier)
-                    ' A duplicate ITEMID throws and stops the loop; modifiers added before it are
-                    ' kept.
-                    Modifiers.Add(currItem, currItem.ItemID.ToString)
+                    Try
+                        currItem = New cModifier(currModifier)
+                        ' A duplicate or non-numeric ITEMID throws; that modifier is skipped and
+                        ' the rest are read.
+                        Modifiers.Add(currItem, currItem.ItemID.ToString)
+                    Catch ex As Exception
+                    End Try
                 Next
             End If
         Catch ex As Exception
@@ -346,9 +355,13 @@ Public Class cModifierGroups
                 Dim currModifierGroup As XmlElement
                 Dim currItem As cModifierGroup
                 For Each currModifierGroup In ModifierGroupsList
-                    currItem = New cModifierGroup(currModifierGroup)
-                    ' A group whose constructor throws ends this loop; groups already added stay.
-                    ModifierGroups.Add(currItem, currItem.ID.ToString)
+                    Try
+                        currItem = New cModifierGroup(currModifierGroup)
+                        ' A group whose constructor throws, or whose ID repeats, is skipped; later
+                        ' groups are still read.
+                        ModifierGroups.Add(currItem, currItem.ID.ToString)
+                    Catch ex As Exception
+                    End Try
                 Next
             End If
         Catch ex As Exception
