@@ -262,7 +262,7 @@ Public Module modXMLConsts
     ''' Doubled quotes are how a Visual Basic literal holds a single quote character. The root name
     ''' must stay equal to DD_IMPORT.
     ''' </summary>
-    Public Const DD_IMPORTSTRING As String = "<?xml version=""1.0"" ?><IMPORT xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" noNamespaceSchemaLocation=""DDImport.xsd""></IMPORT>"
+    Public Const DD_IMPORTSTRING As String = "<?xml version=""1.0"" ?><IMPORT xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xsi:noNamespaceSchemaLocation=""DDImport.xsd""></IMPORT>"
 
     ''' <summary>
     ''' The DD constants name elements of the import and menu export files, a vocabulary separate
