@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Reflection;
 using System.Xml;
@@ -14,9 +15,9 @@ namespace DorroVia.Common.InfrastructureServices.Helpers.Xml
 		where TConcrete : TInterface
 	{
 		/// <summary>
-		/// Shared across all threads and not locked, so concurrent first use could race on Add.
+		/// Shared across all threads, so a concurrent dictionary: two threads' first use may both add the type.
 		/// </summary>
-		private static readonly Dictionary<Type, ConstructorInfo> ConstructorCache = new Dictionary<Type, ConstructorInfo>();
+		private static readonly ConcurrentDictionary<Type, ConstructorInfo> ConstructorCache = new ConcurrentDictionary<Type, ConstructorInfo>();
 
 		public static TInterface SingleOrDefault(XmlElement context, string xPathQuery, ILog logger)
 		{
@@ -52,7 +53,7 @@ namespace DorroVia.Common.InfrastructureServices.Helpers.Xml
 						// log, not an exception.
 						throw new Exception(error);
 					}
-					ConstructorCache.Add(concreteType, typeConstructor);
+					ConstructorCache.TryAdd(concreteType, typeConstructor);
 				}
 				else
 				{
