@@ -2,6 +2,8 @@ using System;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
+using System.Runtime.Serialization.Formatters.Binary;
+using System.Security.Cryptography;
 using System.Threading;
 using DorroVia.Client.StoreIntegration.Transport;
 using DorroVia.POSLink.SecureConfiguration;
@@ -16,7 +18,7 @@ namespace DorroVia.Client.StoreIntegration.Tests
     {
         static readonly ILog Log = LogManager.GetLogger("StoreIntegrationTests");
 
-        static void StoreForLoopback()
+        static int StoreForLoopback()
         {
             var probe = new TcpListener(IPAddress.Loopback, 0);
             probe.Start();
@@ -29,6 +31,7 @@ namespace DorroVia.Client.StoreIntegration.Tests
             settings.SetValue("INSTORESERVICES", "SERVICETCPPORT", port.ToString());
             settings.SetValue("INSTORESERVICES", "MAXWAITSECONDS", "5");
             Assert.True(settings.Save(), settings.LastErrorMessage);
+            return port;
         }
 
         static IServiceResponse Send(RequestListener listener, string contents)
@@ -58,6 +61,51 @@ namespace DorroVia.Client.StoreIntegration.Tests
 
             Assert.Null(response.FailReason);
             Assert.Equal("<POSRESPONSE><POSREQUEST><POSSTATUS/></POSREQUEST></POSRESPONSE>", response.ReplyContents);
+        }
+
+        // The listener's side played by hand: a reply framed as the transport frames it (length,
+        // SHA-1 of the payload, the serialized object), written in two parts with a pause between.
+        static IServiceResponse AnsweredBy(object reply)
+        {
+            int port = StoreForLoopback();
+            var payload = new MemoryStream();
+            new BinaryFormatter().Serialize(payload, reply);
+            byte[] frame = new byte[payload.Length + 28];
+            BitConverter.GetBytes(frame.LongLength).CopyTo(frame, 0);
+            new SHA1Managed().ComputeHash(payload.ToArray()).CopyTo(frame, 8);
+            payload.ToArray().CopyTo(frame, 28);
+
+            var peer = new TcpListener(IPAddress.Loopback, port);
+            peer.Start();
+            var answer = new Thread(() =>
+            {
+                using (Socket s = peer.AcceptSocket())
+                {
+                    s.Receive(new byte[8191]);
+                    s.Send(frame, 0, 40, SocketFlags.None);
+                    Thread.Sleep(300);
+                    s.Send(frame, 40, frame.Length - 40, SocketFlags.None);
+                }
+            });
+            answer.Start();
+            try
+            {
+                return Transport.Client.ExecuteRequest(new ServiceRequest { RequestContents = "<POSREQUEST><POSSTATUS/></POSREQUEST>" }, new Configuration(), Log);
+            }
+            finally
+            {
+                answer.Join();
+                peer.Stop();
+            }
+        }
+
+        [Fact]
+        public void ClientReadsAReplyThatArrivesInTwoParts()
+        {
+            IServiceResponse response = AnsweredBy(new ServiceResponse { ReplyContents = "<POSRESPONSE>" + new string('x', 5000) + "</POSRESPONSE>" });
+
+            Assert.Null(response.FailReason);
+            Assert.Equal("<POSRESPONSE>" + new string('x', 5000) + "</POSRESPONSE>", response.ReplyContents);
         }
 
         [Fact]

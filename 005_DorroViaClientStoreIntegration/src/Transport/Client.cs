@@ -40,7 +40,8 @@ namespace DorroVia.Client.StoreIntegration.Transport
 
                 byte[] received = null;
                 long receivedLength = 0;
-                while (ns.DataAvailable)
+                // Read until the length that heads the message has arrived, or the peer closes
+                while (ns.DataAvailable || (receivedLength > 0 && (receivedLength < 8 || receivedLength < BitConverter.ToInt64(received, 0))))
                 {
                     byte[] temp = new byte[client.ReceiveBufferSize];
                     int bytesReceived = ns.Read(temp, 0, temp.Length);
@@ -61,6 +62,7 @@ namespace DorroVia.Client.StoreIntegration.Transport
                             System.Buffer.BlockCopy(temp, 0, received, previousLength, bytesReceived);
                         }
                     }
+                    else break;
                 }
 
                 if (receivedLength > 0)
