@@ -109,6 +109,14 @@ namespace DorroVia.Client.StoreIntegration.Tests
         }
 
         [Fact]
+        public void ClientBuildsNoTypeButTheServiceResponseFromAReply()
+        {
+            IServiceResponse response = AnsweredBy(new Version(1, 2));
+
+            Assert.Equal("Bad Message Received; Type Not Allowed (System.Version)", response.FailReason);
+        }
+
+        [Fact]
         public void ListenerWithoutSubscriberRepliesWithTheReason()
         {
             StoreForLoopback();

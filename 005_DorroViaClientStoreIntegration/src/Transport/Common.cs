@@ -3,6 +3,8 @@ using System.IO;
 using System.Security.Cryptography;
 using System.Text;
 using System.Net.Sockets;
+using System.Reflection;
+using System.Runtime.Serialization;
 using System.Runtime.Serialization.Formatters.Binary;
 using log4net;
 
@@ -90,10 +92,27 @@ namespace DorroVia.Client.StoreIntegration.Transport
             }
 
             BinaryFormatter formatter = new BinaryFormatter();
+            formatter.Binder = new ServiceTypesBinder();
             MemoryStream anotherStream = new MemoryStream(received, 28, (int)(length - 28));
             object theObject = formatter.Deserialize(anotherStream);
 
             return theObject;
+        }
+
+        /// <summary>
+        /// Binds a message's types to the service request and response alone, so no other type is built from network data
+        /// </summary>
+        sealed class ServiceTypesBinder : SerializationBinder
+        {
+            public override Type BindToType(string assemblyName, string typeName)
+            {
+                foreach (Type allowed in new Type[] { typeof(ServiceRequest), typeof(ServiceResponse) })
+                {
+                    if (allowed.FullName == typeName && allowed.Assembly.GetName().Name == new AssemblyName(assemblyName).Name) return allowed;
+                }
+
+                throw new SerializationException(string.Format("Bad Message Received; Type Not Allowed ({0})", typeName));
+            }
         }
     }
 }
