@@ -63,6 +63,20 @@ namespace DorroVia.Client.StoreIntegration.Tests
             Assert.Equal("<POSRESPONSE><POSREQUEST><POSSTATUS/></POSREQUEST></POSRESPONSE>", response.ReplyContents);
         }
 
+        [Fact]
+        public void ListenerReadsARequestLargerThanItsBuffer()
+        {
+            StoreForLoopback();
+            var listener = new RequestListener();
+            listener.FulfillRequest += request => new ServiceResponse { ReplyContents = request.RequestContents };
+            string contents = "<POSREQUEST NOTE=\"" + new string('x', 20000) + "\"><POSSTATUS/></POSREQUEST>";
+
+            IServiceResponse response = Send(listener, contents);
+
+            Assert.Null(response.FailReason);
+            Assert.Equal(contents, response.ReplyContents);
+        }
+
         // The listener's side played by hand: a reply framed as the transport frames it (length,
         // SHA-1 of the payload, the serialized object), written in two parts with a pause between.
         static IServiceResponse AnsweredBy(object reply)

@@ -157,7 +157,16 @@ namespace DorroVia.Client.StoreIntegration.Transport
                 // Get The Request
                 byte[] received = new byte[8191];
 
-                int receivedBytes = s.Receive(received);
+                // Read until the length that heads the message has arrived, or the peer closes; an
+                // unpacked request has no length, so it is what has arrived
+                int receivedBytes = 0, bytesRead;
+                do
+                {
+                    if (receivedBytes == received.Length) Array.Resize(ref received, received.Length * 2);
+                    bytesRead = s.Receive(received, receivedBytes, received.Length - receivedBytes, SocketFlags.None);
+                    receivedBytes += bytesRead;
+                }
+                while (bytesRead > 0 && (m_unpack ? (receivedBytes < 8 || receivedBytes < BitConverter.ToInt64(received, 0)) : s.Available > 0));
                 Logger.InfoFormat(@"Transport.Server - Received Request from InStoreWebService ({0} bytes)", receivedBytes);
 
                 // Convert The Request Into C# Object
