@@ -27,8 +27,9 @@ namespace DorroVia.Client.StoreIntegration
 
         public Configuration()
         {
-            // Stays false when the settings store fails to open or reports itself invalid. Every
-            // value below then keeps its type default, so callers check IsValid before use.
+            // Stays false when the settings store fails to open, reports itself invalid or fails
+            // while a value is read (the reading thread then ends without rethrowing). Values not
+            // read keep their type default, so callers check IsValid before use.
             IsValid = false;
             try 
             {
@@ -94,7 +95,7 @@ namespace DorroVia.Client.StoreIntegration
             catch(Exception ex)
             {
                 Console.WriteLine(ex);
-                throw;
+                return;
             }
         }
     }
