@@ -72,7 +72,7 @@ namespace DorroVia.Client.StoreIntegration.Transport
             catch (Exception e)
             {
                 Logger.Fatal(e);
-                if (m_server.Connected)
+                if (!m_aborted)
                 {
                     m_server.BeginAccept(new AsyncCallback(OnEndAccept),null);
                 }
