@@ -253,7 +253,8 @@ namespace DorroVia.Client.StoreIntegration.Transport
 
         static IPAddress LocalHostIpAddress()
         {
-            IPAddress ipAddress = Dns.GetHostEntry(Dns.GetHostName()).AddressList[0];
+            // the server's socket is IPv4, so the host's first IPv4 address
+            IPAddress ipAddress = Array.Find(Dns.GetHostEntry(Dns.GetHostName()).AddressList, a => a.AddressFamily == AddressFamily.InterNetwork);
 
             return ipAddress;
         }
