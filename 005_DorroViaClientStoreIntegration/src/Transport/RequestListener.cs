@@ -85,6 +85,7 @@ namespace DorroVia.Client.StoreIntegration.Transport
                 // Make Sure Thread Exits
                 m_threadHold.Set();
                 m_serverThread.Join();
+                m_serverThread = null;
             }
         }
 

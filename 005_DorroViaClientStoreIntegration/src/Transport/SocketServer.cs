@@ -40,6 +40,8 @@ namespace DorroVia.Client.StoreIntegration.Transport
             catch (Exception e)
             {
                 Logger.Fatal(e);
+                if (m_server != null) m_server.Close();
+                m_server = null;
                 return false;
             }
 
