@@ -204,6 +204,8 @@ Friend Class clsMenuItem
         Mod2 = 1
         'loop thru MOD1..MOD10 to get modifier groups -- ignore 0 values
         For ctr = 1 To 10 Step 1
+            ' A null or missing MOD column fails the read below and counts as 0.
+            modVal = 0
             modVal = rs.Fields("MOD" & CStr(ctr)).Value
             If modVal > 0 Then
                 m_modList(Mod2) = modVal

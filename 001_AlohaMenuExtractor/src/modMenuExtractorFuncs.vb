@@ -289,7 +289,7 @@ L0:
         ' With no event for the menu, a single DAILY entry starting at 00:00 is written, so
         ' MENUTIMES is never empty.
         If foundCtr = 0 Then
-            thisElem = gloAlohaMenu.createElement("PERIOD")
+            thisElem = gloAlohaMenu.createElement("SELECTED")
             thisElem.setAttribute("PERIOD", "DAILY")
             thisElem.setAttribute("STARTTIME", "00:00")
             menuElem2.appendChild(thisElem)
@@ -1283,8 +1283,10 @@ L0:
         Return retElem
 L0:
         Call WriteEvent("buildTenders() STEP:" & step1 & Err.Description, LogTypes.EVENTLOG_ERROR)
-        ' Resume Next continues after the failing statement, so the error is logged and the loop
-        ' carries on.
+        ' A tender table that cannot be opened (step 1) returns no list, as the other tables'
+        ' builders do. After any later error, Resume Next continues after the failing statement, so
+        ' the error is logged and the loop carries on.
+        If step1 = 1 Then Exit Function
         Resume Next
 
     End Function

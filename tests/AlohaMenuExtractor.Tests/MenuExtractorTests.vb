@@ -63,6 +63,23 @@ Public Class MenuExtractorTests
         Return menu.Element("MENUITEMS").Elements("MENUITEM").Single(Function(e) e.@ITEMID = id)
     End Function
 
+    ''' <summary>Blanks a field of the first record of a table in the data copy, as dBASE keeps a null.</summary>
+    Private Sub BlankField(ByVal table As String, ByVal field As String)
+        Dim dbf = Path.Combine(Data, table)
+        Dim bytes = File.ReadAllBytes(dbf)
+        ' records follow the header; each starts with its deletion flag
+        Dim offset = BitConverter.ToInt16(bytes, 8) + 1
+        Dim descriptor = 32
+        While Text.Encoding.ASCII.GetString(bytes, descriptor, 11).TrimEnd(ChrW(0)) <> field
+            offset += bytes(descriptor + 16)
+            descriptor += 32
+        End While
+        For i = 0 To bytes(descriptor + 16) - 1
+            bytes(offset + i) = AscW(" "c)
+        Next
+        File.WriteAllBytes(dbf, bytes)
+    End Sub
+
     Private Shared Sub WaitFor(ByVal condition As Func(Of Boolean))
         Dim until = Now.AddSeconds(60)
         While Not condition()
@@ -171,6 +188,30 @@ Public Class MenuExtractorTests
     Public Sub IgnoreBlankShortDescLeavesOutItemsWithoutOne()
         Dim menu = Extract("/IGNOREBLANKSHORTDESC")
         Assert.Equal("1001,1002,1003,1004,2004,2005,2006", Values(menu, "MENUITEMS/MENUITEM", "ITEMID"))
+    End Sub
+
+    <Fact>
+    Public Sub NullModColumnAddsNoGroupAgain()
+        ' 1001: MOD1 = 2, MOD2 null
+        BlankField("ITM.DBF", "MOD2")
+        Dim menu = Extract("/MENUFILTER ALL")
+        Assert.Equal("2", Values(Item(menu, "1001"), "MENUITEMMODIFIERS/MENUITEMMODGRP", "MODGRPID"))
+    End Sub
+
+    <Fact>
+    Public Sub MenuWithoutEventsIsSelectedDailyFromMidnight()
+        Dim events = Path.Combine(Data, "Events.cfg")
+        File.WriteAllLines(events, File.ReadAllLines(events).Where(Function(line) Not line.EndsWith("SETBARMENU 2")))
+        Dim menu = Extract("/MENUFILTER ALL")
+        Assert.Equal("1 DAILY 11:00,2 DAILY 00:00", String.Join(",", menu.<MENUS>.<MENU>.Select(Function(m) m.@MENUID & " " & m.<MENUTIMES>.<SELECTED>.@PERIOD & " " & m.<MENUTIMES>.<SELECTED>.@STARTTIME)))
+    End Sub
+
+    <Fact>
+    Public Sub TenderTableThatCannotBeOpenedEndsTheRun()
+        File.Delete(Path.Combine(Data, "TDR.DBF"))
+        Assert.True(Start("/S /MENUFILTER ALL").WaitForExit(60000), "still running")
+        Assert.Contains("buildTenders() STEP:1", Log())
+        Assert.False(File.Exists(MenuFile))
     End Sub
 
     <Fact>
