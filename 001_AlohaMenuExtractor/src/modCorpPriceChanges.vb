@@ -88,6 +88,8 @@ hell:
 bye:
         ' Any other error returns False and logs the step reached.
         loadCorpPriceChanges = False
+        ' Past step 2 the table is open.
+        If step_number > 2 Then gloCorpPriceChangeRS.Close()
         Dim logMsg As String
         logMsg = "loadCorpPriceChanges()" & Err.Description & "; STEP:" & step_number
         Call WriteEvent(logMsg)

@@ -158,6 +158,7 @@ nextevent:
 
         Exit Function
 hell:
+        FileClose(1)
         Exit Function
 bye:
         Dim errmsg As String

@@ -156,7 +156,6 @@ Module modMenuExtractorFuncs
                                 step1 = 7
                                 thisPrice = thisMenuItem.Price
                                 thisMenuItem.SubMenuPrice = thisMenuItem.Price
-                                thisPrice = thisPrice / 100
                                 thisItemElem.setAttribute("PRICE", VB6.Format(thisMenuItem.Price, "0.00"))
                             End If
                         End If
@@ -184,6 +183,7 @@ Module modMenuExtractorFuncs
                     If found = False Then
                         gloSubMenuItems.Add(thisMenuItem2, thisMenuItem2.ItemID)
                     End If
+                    On Error GoTo L1
                 End If
                 addItemIDtoList(thisItemID)
             End If
@@ -467,8 +467,10 @@ L0:
                     addPriceLevelIDtoList(ItemID)
                 End If
             End If
+            On Error GoTo L0
             thisRec.MoveNext()
         Loop
+        thisRec.Close()
         Return True
 L0:
         loadMenuItems = False
@@ -563,8 +565,9 @@ L0:
                         On Error Resume Next
                         desc = ""
                         desc = gloCategoryNames(CStr(thisCatID))
+                        found = (Err.Number <> 5)
                         On Error GoTo L0
-                        If Err.Number <> 5 Then
+                        If found = True Then
                             thisCat.setAttribute("DESC", desc)
                         End If
                         thisCatList.appendChild(thisCat)
@@ -884,6 +887,7 @@ L0:
                             On Error Resume Next
                             thisItemID = gloReferencedModifierGroups("K" & modID)
                             found = (Err.Number <> 5)
+                            On Error GoTo L0
                             If found = True Then
                                 thisMod = buildMenuMod(rec)
                                 retElem.appendChild(thisMod)
@@ -902,6 +906,7 @@ L0:
                 thisEOF = rec.EOF
             Loop
             rec.Close()
+            dbaseMods.Close()
         End If
         retElem.setAttribute("COUNT", retElem.childNodes.length)
         buildModiferGroupList = retElem
@@ -984,6 +989,7 @@ L0:
                 rec.MoveNext()
                 thisEOF = rec.EOF
             Loop
+            rec.Close()
         End If
         Return retElem
 L0:
@@ -1048,6 +1054,7 @@ L0:
             thisRec.MoveNext()
             thisEOF = thisRec.EOF
         Loop
+        thisRec.Close()
         Exit Sub
 L0:
         Call WriteEvent("createItemListFilteredByCategory()" & Err.Description, LogTypes.EVENTLOG_ERROR)
@@ -1158,6 +1165,8 @@ L0:
             rec.MoveNext()
             thisEOF = rec.EOF
         Loop
+        rec.Close()
+        thisModDB.Close()
 
         Return retElem
 L0:
@@ -1212,6 +1221,7 @@ L0:
             orderModeRec.MoveNext()
             thisEOF = orderModeRec.EOF
         Loop
+        orderModeRec.Close()
 
         Return retElem
 L0:
@@ -1279,6 +1289,7 @@ L0:
             TenderRec.MoveNext()
             thisEOF = TenderRec.EOF
         Loop
+        TenderRec.Close()
 
         Return retElem
 L0:

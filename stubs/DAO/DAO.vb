@@ -24,6 +24,12 @@ Public Class Database
         rec.Open(Name, folder, , , ADODB.CommandTypeEnum.adCmdTable)
         Return rec
     End Function
+
+    ''' <summary>
+    ''' The folder holds no open file between reads, so there is nothing to release.
+    ''' </summary>
+    Public Sub Close()
+    End Sub
 End Class
 
 ''' <summary>
