@@ -1259,7 +1259,7 @@ updateError:
                             tmpErrElem = tmpErrList.Item(0)
                             If tmpErrElem.ChildNodes.Count > 0 Then
                                 For cntErrors = 0 To tmpErrElem.ChildNodes.Count - 1
-                                    gloPOSErrorsResponseElem.AppendChild(gloPOSErrorsResponseElem.OwnerDocument.ImportNode(tmpErrElem.ChildNodes(cntErrors), True))
+                                    gloPOSLogsResponseElem.AppendChild(gloPOSLogsResponseElem.OwnerDocument.ImportNode(tmpErrElem.ChildNodes(cntErrors), True))
                                 Next
                             End If
                         End If
@@ -1345,7 +1345,7 @@ CustomPrintError:
             currErrors = tmpErrList.Item(0)
             If currErrors.ChildNodes.Count > 0 Then
                 For idxDoc = 0 To currErrors.ChildNodes.Count - 1
-                    gloPOSErrorsResponseElem.AppendChild(gloPOSErrorsResponseElem.OwnerDocument.ImportNode(currErrors.ChildNodes(idxDoc), True))
+                    gloPOSLogsResponseElem.AppendChild(gloPOSLogsResponseElem.OwnerDocument.ImportNode(currErrors.ChildNodes(idxDoc), True))
                 Next
             End If
         End If

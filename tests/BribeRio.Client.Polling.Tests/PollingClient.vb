@@ -52,8 +52,8 @@ Public Class PollingClient
         settings.SetValue("INSTORESERVICES", "PUBDIR", PubDir)
         settings.SetValue("HTTP", "SECURESERVICEURL", "http://127.0.0.1:" & orderServerPort & "/")
         settings.SetValue("HTTP", "REQUESTTIMEOUT", "10")
-        ' the POS terminal and login the provider works with (stubs/Aloha/DATA/IBERLIB53.XML)
-        For Each key In {"TERMID=1", "COMEMPID=100", "COMEMPJC=10", "COMEMPPW=1234", "QUEUEID=1", "DEFAULTTBLID=10"}
+        ' the POS terminal and login the provider works with (stubs/Aloha/DATA/IBERLIB53.XML), and the delivery tickets' printer
+        For Each key In {"TERMID=1", "COMEMPID=100", "COMEMPJC=10", "COMEMPPW=1234", "QUEUEID=1", "DEFAULTTBLID=10", "DELTICKETPRINTERID=2"}
             settings.SetValue("ALOHAINT", key.Split("="c)(0), key.Split("="c)(1))
         Next
         Assert.True(settings.Save(), settings.LastErrorMessage)

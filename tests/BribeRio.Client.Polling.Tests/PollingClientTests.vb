@@ -70,6 +70,16 @@ Public Class PollingClientTests
     End Sub
 
     <Fact>
+    Public Sub DeliveryTicketIsLoggedInTheLogsNotTheErrors()
+        Dim doc = Reply(client, "<POSREQUEST><CHECKREQUESTS><ADDCHECK ORDERMODE=""2"" ORDERID=""5008"" EXTCHECKID=""WEB5008"">" &
+            "<CONTACT FIRSTNAME=""Ann"" LASTNAME=""Lee"" PHONE1=""555-0101""/><DELIVERY ADDRESS1=""1 Elm St"" CITY=""Springfield"" STATE=""IL"" POSTALCODE=""62701""/>" & FriesAndSoda & "</ADDCHECK></CHECKREQUESTS></POSREQUEST>")
+
+        Assert.Equal("0", doc.SelectSingleNode("/POSRESPONSE/ERRORS/@COUNT").Value)
+        Assert.Equal("1", doc.SelectSingleNode("/POSRESPONSE/LOGS/@COUNT").Value)
+        Assert.Contains("PRINTED DELIVERY TICKET:", doc.SelectSingleNode("/POSRESPONSE/LOGS/LOG/@TEXT").Value)
+    End Sub
+
+    <Fact>
     Public Sub PrintRequestGoesToThePrinterItNames()
         Dim doc = Reply(client, "<POSREQUEST><PRINTREQUESTS><PRINTREQUEST PRINTERID=""2""><LINE>Order 5002 is ready</LINE></PRINTREQUEST></PRINTREQUESTS></POSREQUEST>")
 
