@@ -1601,7 +1601,7 @@ HttpError:
             ReportLog("FTP: Uploading Menu to:" & ftpSite & " FILE:" & ftpTargetfile)
 
             ' Create ftpRequest object - assign with the URI of the ftpServer + filename
-            ftpRequest = WebRequest.Create(ftpSite)
+            ftpRequest = WebRequest.Create(ftpFileInfo.Uri)
 
             ' Inidcate we are uploading a file.
             ftpRequest.Method = WebRequestMethods.Ftp.UploadFile
@@ -1630,7 +1630,7 @@ HttpError:
             ftpStream = Nothing
             ftpResponse = ftpRequest.GetResponse
 
-            If ftpResponse.StatusCode = FtpStatusCode.FileActionOK Then
+            If ftpResponse.StatusCode = FtpStatusCode.ClosingData OrElse ftpResponse.StatusCode = FtpStatusCode.FileActionOK Then
                 ftpResponse.Close()
                 ReportLog("FTP: Menu Upload Completed Successfully.")
                 ftpMenu = True
@@ -1641,12 +1641,15 @@ HttpError:
 
 
         Else
-            ftpMenu = True
+            ftpMenu = False
         End If
 
         Exit Function
 FTPError:
         ReportErr("ftpMenu:" & Err.Description)
+        If Not fileStream Is Nothing Then fileStream.Close()
+        If Not ftpStream Is Nothing Then ftpStream.Close()
+        If Not ftpResponse Is Nothing Then ftpResponse.Close()
 
         ftpMenu = False
         Exit Function
