@@ -253,7 +253,7 @@ Partial Public Class MainForm
           Else
             rowsAffected = processHTTPPOSRequests()
             If rowsAffected > 0 Then
-              OrdersPending = False
+              OrdersPending = True
             End If
 
             gloTotalOrders = gloTotalOrders + rowsAffected
@@ -285,6 +285,9 @@ Partial Public Class MainForm
       tmrScanCountDown.Enabled = True
     Catch Ex As Exception
       ReportErr("tmrCheckOrders_Timer: Step:" & stepNum & "; " & Ex.Message)
+      Me.Cursor = Cursors.Default
+      tmrCheckOrders.Enabled = True
+      tmrScanCountDown.Enabled = True
     End Try
 
   End Sub
@@ -853,6 +856,7 @@ HttpError:
         Catch ex As Exception
             ReportDebug(3, "URL:" & postData)
             ReportErr(ex.ToString)
+            Return False
         Finally
             If Not IsNothing(requestStream) Then
                 requestStream.Close()
