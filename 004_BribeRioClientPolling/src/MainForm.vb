@@ -1501,9 +1501,11 @@ HttpError:
                                 reqStream = Nothing
 
                                 tmpResponse = apiReq.GetResponse
+                                isTransferSuccessful = Not tmpResponse Is Nothing
                                 ReportDebug(4, "Posted Response to:" & tmpstr)
 
                                 ReportDebug(4, "HttpStatus: " & tmpResponse.StatusCode.ToString)
+                                tmpResponse.Close()
                             Else
                                 isTransferSuccessful = False
                             End If
