@@ -972,7 +972,9 @@ HttpError:
 
             Log.Info("XmlPollingClient: Dispatching ExtractMenu Request to POSBridge")
             UsePOSBridge(PosBridgeMethod.ExtractMenu, Nothing, New ExtractMenuParameters With {.TargetFile = tmpFile, .MenuFilter = content, .SubscriberId = gloSubscriberID, .LicenseeSiteId = gloLicenseeSiteID})
-            Return File.ReadAllText(tmpFile)
+            Dim menuContents = File.ReadAllText(tmpFile)
+            File.Delete(tmpFile)
+            Return menuContents
         End If
 
         tmpList = posRequest.GetElementsByTagName("PULLORDER")
@@ -1720,6 +1722,7 @@ HttpError:
         End If
 
         updateProgramCodes = False
+        Exit Function
 
 XMLError:
         ReportErr("updateProgramCodes:" & Err.Description)

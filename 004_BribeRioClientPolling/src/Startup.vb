@@ -87,6 +87,7 @@ Module Startup
     End Sub
 
     Private Sub AppDomain_UnhandledException(ByVal sender As Object, ByVal e As UnhandledExceptionEventArgs)
-        DisplayCustomErrorLogic(CType(e.ExceptionObject, Exception))
+        ' Raised on the thread that failed, so the display goes through the form's thread as above.
+        SafeApplication_ThreadException(sender, New ThreadExceptionEventArgs(CType(e.ExceptionObject, Exception)))
     End Sub
 End Module
