@@ -641,7 +641,7 @@ Partial Class clsAlohaCheck
     End Function
 
     ''' <summary>
-    ''' Returns the modifier's PRICE plus, recursively, the prices of its MODMOD descendants. A
+    ''' Returns the modifier's PRICE plus, recursively, the prices of its MODMOD children. A
     ''' missing or unparsable PRICE counts as 0, since On Error Resume Next skips the CDbl.
     ''' </summary>
     Public Function computePriceForMod(ByRef ModElem As XmlElement) As Double
@@ -654,7 +654,7 @@ Partial Class clsAlohaCheck
             modPrice = CDbl(currModPrice)
         End If
 
-        ModModList = ModElem.GetElementsByTagName("MODMOD")
+        ModModList = ModElem.SelectNodes("MODMOD")
         If ModModList.Count > 0 Then
             For i = 0 To ModModList.Count - 1
                 modPrice = modPrice + computePriceForMod(ModModList.Item(i))
@@ -717,12 +717,12 @@ Partial Class clsAlohaCheck
 
         On Error GoTo StepErrorHandler
 
-        ModMods = ModElem.GetElementsByTagName("MODMOD")
+        ModMods = ModElem.SelectNodes("MODMOD")
         If ModMods.Count > 0 Then
             For i = 0 To ModMods.Count - 1
                 stepNum = 3
-                ' Nested messages are attached to the value returned by ApplySpecialMessage above.
-                processModAsKitchenMsg = processModAsKitchenMsg(ModMods.Item(i), checkID, returnCode)
+                ' Nested messages are attached to the same parent entry as this one.
+                processModAsKitchenMsg = processModAsKitchenMsg(ModMods.Item(i), checkID, parentEntryID)
                 If Not processModAsKitchenMsg Then Exit For
             Next
         End If
@@ -1508,7 +1508,7 @@ ErrorHandler:
     ''' Applies each payment of the ADDTENDER list and polls the POS until it is approved, declined
     ''' or timed out.
     ''' </summary>
-    Public Function processAddTenders(ByVal addList As XmlNodeList, ByVal paymentMsg As String) As Boolean
+    Public Function processAddTenders(ByVal addList As XmlNodeList, ByRef paymentMsg As String) As Boolean
 
 
         Dim xelAddItem As XmlElement
@@ -1712,8 +1712,7 @@ ApplyCompErrorHandler:
     End Function
 
     ''' <summary>
-    ''' Tenders are applied before comps. When both lists exist, the comps result replaces the
-    ''' tenders result, so the return value reflects the comps alone.
+    ''' Tenders are applied before comps. The result is False when either list failed.
     ''' </summary>
     Public Function processPaymentRequests(ByRef paymentRequests As XmlElement, ByRef paymentMsg As String) As Boolean
         Dim AddTendersList, AddCompsList As XmlNodeList
@@ -1726,7 +1725,7 @@ ApplyCompErrorHandler:
 
         AddCompsList = paymentRequests.GetElementsByTagName("ADDCOMP")
         If AddCompsList.Count > 0 Then
-            processPaymentRequests = processAddComps(AddCompsList)
+            If Not processAddComps(AddCompsList) Then processPaymentRequests = False
         End If
 
     End Function
@@ -1747,7 +1746,8 @@ ApplyCompErrorHandler:
 
 
 
-        While readObjects
+        ' The enumeration ends when First or Next throws or returns Nothing.
+        While readObjects AndAlso Not orderModeObj Is Nothing
             ' An error reading ID or NAME is reported and returns the name found so far.
             On Error GoTo ReportError
             currOrderModeID = orderModeObj.GetLongVal("ID")
@@ -2242,6 +2242,7 @@ ErrorHandler:
                 gloCheckID = intCheckID
             Else
                 intCheckID = currCheckID
+                gloCheckID = intCheckID
             End If
             On Error GoTo ErrorHandler
 
@@ -2735,6 +2736,7 @@ ErrorHandler:
 
         Exit Function
 ErrorHandler:
+        currRawErrNum = Err.Number
         reportErr(9, "voidCheck: STEP:" & stepNum & "; " & getAlohaErrNumAndText(currRawErrNum))
         Exit Function
 

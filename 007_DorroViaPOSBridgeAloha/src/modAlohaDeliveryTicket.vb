@@ -180,7 +180,7 @@ errHandler:
         ' This call also rewrites gloCheckID and gloCheckName. createCheckPromos reads
         ' gloCurrCheckObject, so it must be loaded before the sections below are written.
         gloCurrCheckObject = getCurrentCheckObj(gloCheckID)
-        If IsDBNull(gloCurrCheckObject) = True Then
+        If gloCurrCheckObject Is Nothing Then
             Exit Function
         End If
 
@@ -487,6 +487,13 @@ errHandler:
             If Len(gloContactEmail) > 0 Then
                 lineDataPrint = gloCurrDoc.CreateElement("PRINTCENTERED")
                 lineDataPrint.InnerText = Trim(gloContactEmail)
+                cmdElem.AppendChild(lineDataPrint)
+            End If
+
+            ' Print Carryout Note
+            If Len(CheckOutNote) > 0 Then
+                lineDataPrint = gloCurrDoc.CreateElement("PRINTCENTERED")
+                lineDataPrint.InnerText = Trim(CheckOutNote)
                 cmdElem.AppendChild(lineDataPrint)
             End If
 
@@ -1027,7 +1034,8 @@ errhandler:
         thisCatEnum = checkSectionObject.GetEnum(AlohaObjectTypes.CheckCtgy)
         thisCatObject = thisCatEnum.First()
         step_Renamed = 5
-        ' These globals are overwritten on every call, before the ID test below.
+        ' These globals are overwritten on every call, before the ID test below; a mismatch puts
+        ' the requested ID back, so the footer's totals stay those of the requested check.
         gloCheckID = outchkObject.GetLongVal("ID")
         gloCheckName = thisCatObject.GetStringVal("NAME")
         ' A positive ID must match the ID read back, or Nothing is returned. Zero or a
@@ -1037,6 +1045,7 @@ errhandler:
                 step_Renamed = 6
                 getCurrentCheckObj = outchkObject
             Else
+                gloCheckID = thisCheckID
                 getCurrentCheckObj = Nothing
             End If
         Else

@@ -153,6 +153,62 @@ Public Class AddCheckTests
         End Using
     End Sub
 
+    ''' <summary>The RIGHT text beside a LEFT text in the printer's last job.</summary>
+    Private Shared Function RightOf(site As AlohaSite, printer As Integer, left As String) As String
+        Dim doc As New XmlDocument
+        doc.Load(Directory.GetFiles(Path.Combine(site.IberDir, "TMP", "PRINT", printer.ToString())).Max())
+        Return doc.SelectSingleNode(String.Format("//PRINTLEFTRIGHT[LEFT='{0}']/RIGHT", left)).InnerText
+    End Function
+
+    <Fact>
+    Public Sub Delivery_CustomHeader_PrintsTheCheckoutNote()
+        Dim header = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "delheader.OuterXml")
+        File.WriteAllText(header, "<HEADER><PRINTCENTERED>SAMPLE GRILL DELIVERY</PRINTCENTERED></HEADER>")
+        Try
+            Using site As New AlohaSite("ALOHAINT/DELTICKETPRINTERID=2")
+                site.Submit(Order("CHECKOUTNOTE=""Leave at the door""", "<CONTACT FIRSTNAME=""Ann"" LASTNAME=""Lee""/>" &
+                                  "<DELIVERY ADDRESS1=""1 Elm St""/><ITEMREQUESTS>" & Fries & "</ITEMREQUESTS>"))
+                Dim ticket = Printed(site, 2).Single()
+                Assert.Equal("SAMPLE GRILL DELIVERY", ticket(0))
+                Assert.Equal({"Ann Lee", "Leave at the door", "1 Elm St"}, ticket.SkipWhile(Function(t) t <> "Ann Lee").Take(3))
+            End Using
+        Finally
+            File.Delete(header)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Delivery_NestedModifierPricesCountedOnce()
+        Using site As New AlohaSite("ALOHAINT/DELTICKETPRINTERID=2")
+            ' a bacon style that takes toppings: modifiers three levels deep
+            Dim seed = Path.Combine(site.IberDir, "DATA", "IBERLIB53.XML")
+            File.WriteAllText(seed, File.ReadAllText(seed).Replace("LONGNAME=""Extra Crispy""", "LONGNAME=""Extra Crispy"" MODGROUPS=""2"""))
+            Dim reply = site.Submit(Order("", "<DELIVERY ADDRESS1=""1 Elm St""/><ITEMREQUESTS><ADDITEM ITEMID=""1001"" PRICE=""8.50""><MODITEM ITEMID=""2002"" MODCODE=""1""/>" &
+                                          "<MODITEM ITEMID=""2004"" MODCODE=""1"" PRICE=""1.50""><MODMOD ITEMID=""2008"" MODCODE=""1"" PRICE=""0.25"">" &
+                                          "<MODMOD ITEMID=""2005"" MODCODE=""1"" PRICE=""0.75""/></MODMOD></MODITEM></ADDITEM></ITEMREQUESTS>"))
+            Assert.Equal("11.00", AddCheck(reply).GetAttribute("POSCHECKSUBTOTAL"))
+            Assert.Equal("$11.00", RightOf(site, 2, "Cheeseburger"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Delivery_ToACheckNamedByIntCheckId_TicketOfThatCheck()
+        Using site As New AlohaSite("ALOHAINT/DELTICKETPRINTERID=2")
+            site.Submit(Order("", "<ITEMREQUESTS>" & Fries & "</ITEMREQUESTS>"))
+            ' a check opened at the POS by a cashier
+            Dim pos = site.Pos()
+            pos.LogIn(2, 101, "", "")
+            Dim check = pos.AddCheck(2, pos.AddTable(2, 0, 1, "T1", 2))
+            pos.BeginItem(2, check, 1002, "", -999999999)
+            pos.EndItem(2)
+            pos.LogOut(2)
+
+            site.Submit(Order("INTCHECKID=""" & check & """", "<DELIVERY ADDRESS1=""1 Elm St""/><ITEMREQUESTS><ADDITEM ITEMID=""1003""/></ITEMREQUESTS>"))
+            ' 7.25 + 2.95
+            Assert.Equal({"#" & ((check >> 20) * 10000 + (check And &HFFFF)), "$10.20"}, {RightOf(site, 2, "ONLINE ORDER ID:A77"), RightOf(site, 2, "Sub Total")})
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CustomChit_PrintsATicketPerGuest_ContactAddedLast()
         Using site As New AlohaSite("POSORDERBRIDGE/CUSTOMCHIT=SYRERIO1", "POSORDERBRIDGE/CUSTOMCHITPRINTERLIST=2", "ALOHAINT/ADDCONTACTLAST=True", "ALOHAINT/CONTACTMENUITEMID=1010")
