@@ -307,10 +307,10 @@ Partial Public Class AlohaInterface : Implements IDisposable
             IberFuncs.MoveSelectedEntries(termId, 0, internalCheckId, newCheckId)
 
         Catch ex As Exception
-            ' Every failure ends here and is logged at debug level only. newCheckId stays 0 until
-            ' AddCheck succeeds, so 0 means no check was created. A failure during the move still
-            ' returns the new check's ID.
-            feedback.ReportDebug(110, String.Format("Outer Split Check Handler. Ex: {0}", ex.ToString), False)
+            ' Every failure ends here and is reported as an error, and 0 is returned: no check was
+            ' created, or the move into the new one failed (that check stays on the POS, empty).
+            feedback.ReportErr(String.Format("Outer Split Check Handler. Ex: {0}", ex.ToString), False)
+            newCheckId = 0
         End Try
 
         Return newCheckId
@@ -900,7 +900,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
                 If server = "" OrElse iberRoot = "" Then
                     fi = New IO.FileInfo("c:\alohaqs\ibercfg.bat")
                     If fi.Exists Then
-                        cfgText = fi.OpenText().ReadToEnd()
+                        cfgText = IO.File.ReadAllText(fi.FullName)
 
                         ' A value runs from just after the key to the next CRLF, and 7 is the
                         ' length of "SERVER=". For example, "SERVER=POS1" followed by CRLF gives
@@ -924,7 +924,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
                 ' from the values found above.
                 fi = New IO.FileInfo("\\" & server & "\BOOTDRV\" & iberRoot & "\data\aloha.ini")
                 If Not IsNothing(fi) AndAlso fi.Exists Then
-                    iniText = fi.OpenText().ReadToEnd()
+                    iniText = IO.File.ReadAllText(fi.FullName)
                     tzIdx = iniText.IndexOf("TIMEZONE=")
                     ' Only the two characters after "TIMEZONE=" are kept. If fewer than two
                     ' remain, Substring throws, and the Catch turns that into "YES".

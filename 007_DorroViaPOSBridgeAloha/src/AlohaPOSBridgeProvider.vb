@@ -653,6 +653,7 @@ Public Class AlohaPOSBridgeProvider
         Return gloPOSResponse.OuterXml
 LoadXMLError:
         feedback.ReportErr("Aloha POS Order Bridge: Unable to Load XML:" & Err.Description, False)
+        resetIberFuncsInterface()
     End Function
 
     'This hack is necessary in order to avoid Iberlib5 modules trying to load 4.3 dll's.
@@ -734,6 +735,7 @@ LoadXMLError:
                         End If
                         line = reader.ReadLine()
                     Loop
+                    reader.Close()
 
                     Dim result As String = String.Empty
                     Dim s As String = String.Empty
@@ -764,6 +766,8 @@ loginError:
         strHex = Hex(Err.Number)
 
         sstrError = Err.Description
+        feedback.ReportErr("Aloha POS Order Bridge: ResetTerminal failed:" & sstrError & "#" & strHex, False)
+        resetIberFuncsInterface()
         Return False
     End Function
 

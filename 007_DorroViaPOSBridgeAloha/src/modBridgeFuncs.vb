@@ -175,7 +175,7 @@ Module modBridgeFuncs
 
     ''' <summary>
     ''' Stops early with False when the settings fail to validate. Everything after that reads
-    ''' settings into module globals.
+    ''' settings into module globals, and then True is returned.
     ''' </summary>
     Public Function pgmInit(feedback As DorroVia.Common.InfrastructureServices.Log4Net.IReport) As Boolean
         Dim settings = DorroVia.POSLink.SecureConfiguration.AppSettings.AuthorizedInternalOpen()
@@ -262,6 +262,7 @@ Module modBridgeFuncs
         gloPRClientCertificatePassword = settings.GetValue("PAYMENTRETRIEVAL", "CLIENTCERT_PASSWORD")
         gloPRHostId = settings.GetValue("PAYMENTRETRIEVAL", "WEBSERVICE_HOSTID")
         gloPRHostPwd = settings.GetValue("PAYMENTRETRIEVAL", "WEBSERVICE_HOSTPWD")
+        Return True
     End Function
 
     ''' <summary>
