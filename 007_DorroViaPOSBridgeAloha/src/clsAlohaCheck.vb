@@ -1534,6 +1534,8 @@ ErrorHandler:
 
         For i As Integer = 0 To addList.Count - 1
             xelAddItem = addList.ItemOf(i)
+            ' Each tender gets the whole approval timeout.
+            timeOutCounter = 0
 
             tenderIDStr = ""
             On Error Resume Next
