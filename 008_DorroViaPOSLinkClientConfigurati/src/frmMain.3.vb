@@ -21,7 +21,8 @@ Partial Friend Class frmMain
     ''' call.
     ''' </summary>
     Private Sub cmdSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSave.Click
-        Dim sb As New StringBuilder
+        ' The submenu filter read at load is kept; no control of the form changes it.
+        Dim sb As New StringBuilder(m_subMenuFilter)
         Dim settings As AppSettings = AppSettings.Open(m_password)
         ' Stop before writing anything if the store could not be opened, for example when the
         ' password does not match.

@@ -121,7 +121,7 @@ Public Class ConfigurationFormTests
     Public Sub SaveRefusesHttpWithFileAndWritesEveryKeyKeepingOthers()
         MainForm.OnUiThread(
             Sub()
-                Dim main As MainForm = LogIn("GENERAL/POS=MICROS3700", "GENERAL/SITEID=1042", "LTT/P1=kept", "MICROS3700/DBSERVER=res")
+                Dim main As MainForm = LogIn("GENERAL/POS=MICROS3700", "GENERAL/SITEID=1042", "GENERAL/SUBMENUFILTER=3,5", "LTT/P1=kept", "MICROS3700/DBSERVER=res")
                 main("txtSiteID").Text = "2001"
                 main("chkUseFile").Checked = True
                 Assert.EndsWith(": Http And File Interfaces Are Mutually Exclusive", main.Click("cmdSave_Click").Single())
@@ -137,6 +137,7 @@ Public Class ConfigurationFormTests
                 Assert.Equal("res", saved.GetValue("MICROS3700", "DBSERVER"))
                 Assert.Equal("False", saved.GetValue("INSTORESERVICES", "INSTORESERVICESENABLED"))
                 Assert.Equal("kept", saved.GetValue("LTT", "P1"))
+                Assert.Equal("3,5", saved.GetValue("GENERAL", "SUBMENUFILTER"))
                 main.Form.Dispose()
             End Sub)
     End Sub
