@@ -69,6 +69,11 @@ Partial Friend Class frmMain
         Catch ex As Exception
             MsgBox("configureDinerwareScreenCats:" & ex.Message() & "; SQL:" & sql, MsgBoxStyle.Critical, "SYSTEM ERROR")
 
+        Finally
+            ' Release the reader before the command and the command before the connection.
+            If Not IsNothing(dtrReader) Then dtrReader.Close()
+            If Not IsNothing(objCmd) Then objCmd.Dispose()
+            If Not IsNothing(objConn) Then objConn.Close()
         End Try
 
     End Sub
@@ -107,6 +112,11 @@ Partial Friend Class frmMain
         Catch ex As Exception
             MsgBox("configureSelectedPullDown:" & ex.Message() & "; SQL:" & sql, MsgBoxStyle.Critical, "SYSTEM ERROR")
 
+        Finally
+            ' Release the reader before the command and the command before the connection.
+            If Not IsNothing(dtrReader) Then dtrReader.Close()
+            If Not IsNothing(objCmd) Then objCmd.Dispose()
+            If Not IsNothing(objConn) Then objConn.Close()
         End Try
 
     End Sub

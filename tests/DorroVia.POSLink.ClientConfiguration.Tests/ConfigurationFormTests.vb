@@ -50,6 +50,17 @@ Public Class ConfigurationFormTests
         Return main
     End Function
 
+    Private Declare Function readlink Lib "libc" (ByVal path As String, ByVal target As Byte(), ByVal size As Integer) As Integer
+
+    ''' <summary>
+    ''' How many of this process's open files are the given file: SQLite holds one for each open
+    ''' connection to its database.
+    ''' </summary>
+    Private Shared Function OpenHandles(ByVal file As String) As Integer
+        Dim target(4095) As Byte
+        Return Directory.GetFiles("/proc/self/fd").Count(Function(fd) readlink(fd, target, target.Length) = file.Length AndAlso Text.Encoding.UTF8.GetString(target, 0, file.Length) = file)
+    End Function
+
     <Fact>
     Public Sub FirstRunRefusesABlankPasswordIgnoresDifferingOnesAndSetsTheRepeatedOne()
         MainForm.OnUiThread(
@@ -212,6 +223,8 @@ Public Class ConfigurationFormTests
                 Dim categories As CheckedListBox = main("clbDinerwareScreenCats")
                 Assert.Equal({"Burgers ; ACTIVE, # 3", "Specials ; NOT ACTIVE, # 5"}, categories.Items.Cast(Of Object)().Select(Function(i) CStr(i.DisplayName)))
                 Assert.Equal({1}, categories.CheckedIndices.Cast(Of Integer)())
+                ' the lists' connections to the database are closed once they are filled
+                Assert.Equal(0, OpenHandles(db))
                 Assert.Contains("connectionString=""Server=(local);Database=" & db & ";Trusted_Connection=Yes;""", File.ReadAllText(webConfig))
 
                 Assert.Equal({"Change Value?: Are you sure you want to change this value?"}, main.Run(Sub() main("cbDinerwareUsers").SelectedIndex = 0))
