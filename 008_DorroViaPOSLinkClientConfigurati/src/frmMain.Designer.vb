@@ -862,7 +862,7 @@ Private Sub InitializeComponent()
         Me.Frame2.Controls.Add(Me.Label39)
         Me.Frame2.Controls.Add(Me.Label38)
         Me.Frame2.Controls.Add(Me.Label37)
-        Me.Frame2.Controls.Add(Me.Frame1)
+        Me._SSTab1_TabPage_Aloha.Controls.Add(Me.Frame1)
         Me.Frame2.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Frame2.ForeColor = System.Drawing.SystemColors.ControlText
         Me.Frame2.Location = New System.Drawing.Point(325, 10)
@@ -967,7 +967,7 @@ Private Sub InitializeComponent()
         Me.Frame1.Controls.Add(Me.chkAddExtOrderID)
         Me.Frame1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Frame1.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.Frame1.Location = New System.Drawing.Point(31, 83)
+        Me.Frame1.Location = New System.Drawing.Point(325, 275)
         Me.Frame1.Name = "Frame1"
         Me.Frame1.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Frame1.Size = New System.Drawing.Size(261, 73)
