@@ -324,6 +324,7 @@ Partial Friend Class frmMain
             If ErrInfo = "" And sValue = "" Then
                 ErrInfo = "No value found for requested registry key"
             End If
+            If Not kKey Is Nothing Then kKey.Close()
         End Try
 
         Return sValue
@@ -531,12 +532,14 @@ Partial Friend Class frmMain
                 ' are used. With RES 5 checked, the Micros DSN is used instead.
                 connStr = getResConnStr(tbM3700DBName.Text.Trim, tbM3700DBUser.Text.Trim, tbM3700DBPassword.Text.Trim, "Driver=Adaptive Server Anywhere 9.0;Server=micros;Database=%1;UID=%2;PWD=%3")
                 dbConn.Open(connStr)
+                dbConn.Close()
                 MsgBox("RES 4 Connection Succeeded!")
             End If
 
             If rbMicrosDB5.Checked Then
                 connStr = getResConnStr(tbM3700DBName.Text.Trim, tbM3700DBUser.Text.Trim, tbM3700DBPassword.Text.Trim, "DSN=Micros;Server=Micros;Database=%1;UID=%2;PWD=%3")
                 dbConn.Open(connStr)
+                dbConn.Close()
                 MsgBox("RES 5 Connection Succeeded!")
             End If
 

@@ -48,6 +48,10 @@ Public Class Connection
         End If
     End Sub
 
+    Public Sub Close()
+        If odbc IsNot Nothing Then odbc.Close()
+    End Sub
+
     ''' <summary>
     ''' Reads every record of a table, matching the file name &lt;table&gt;.dbf without regard to
     ''' case. Deleted records are left out, as the driver hides them.
