@@ -210,6 +210,9 @@ Partial Friend Class frmMain
             End If
         Catch ex As Exception
             Log.Fatal(ex)
+            ' The tabs and Save button are still hidden, so the user is told and the program ends.
+            MsgBox("Caught Exception: " & ex.Message, MsgBoxStyle.Critical, "SYSTEM ERROR")
+            System.Windows.Forms.Application.Exit()
         Finally
             If Not (password Is Nothing) Then
                 Call password.Close()
@@ -330,6 +333,7 @@ Partial Friend Class frmMain
                 End If
             Catch ex As Exception
                 Log.Fatal(ex)
+                MsgBox("Error Saving New Password: " & vbCrLf + ex.Message, MsgBoxStyle.Critical, Me.Text)
             End Try
         End If
         changePassword.Close()
