@@ -94,9 +94,8 @@ namespace DorroVia.Client.StoreIntegration.Transport
             BinaryFormatter formatter = new BinaryFormatter();
             formatter.Binder = new ServiceTypesBinder();
             MemoryStream anotherStream = new MemoryStream(received, 28, (int)(length - 28));
-            object theObject = formatter.Deserialize(anotherStream);
 
-            return theObject;
+            return formatter.Deserialize(anotherStream);
         }
 
         /// <summary>

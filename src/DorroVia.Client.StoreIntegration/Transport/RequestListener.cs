@@ -240,7 +240,7 @@ namespace DorroVia.Client.StoreIntegration.Transport
                 byte[] rawData = Common.SerializeAndPackage(serviceResponse, Logger);
                 s.SendTimeout = 500;
                 Logger.DebugFormat(@"Sending Reply to Client; Length={0}b; SendTimeout={1}, Blocking={2}", rawData.Length, s.SendTimeout, s.Blocking);
-                int bytesSent = s.Send(rawData);
+                s.Send(rawData);
                 Logger.InfoFormat(@"Transport.Server - Returning Response to InStoreWebService: ({0})", serviceResponse);
             }
             catch (Exception e)
@@ -255,9 +255,7 @@ namespace DorroVia.Client.StoreIntegration.Transport
         static IPAddress LocalHostIpAddress()
         {
             // the server's socket is IPv4, so the host's first IPv4 address
-            IPAddress ipAddress = Array.Find(Dns.GetHostEntry(Dns.GetHostName()).AddressList, a => a.AddressFamily == AddressFamily.InterNetwork);
-
-            return ipAddress;
+            return Array.Find(Dns.GetHostEntry(Dns.GetHostName()).AddressList, a => a.AddressFamily == AddressFamily.InterNetwork);
         }
 
         static bool IsStillConnected(Socket s)
