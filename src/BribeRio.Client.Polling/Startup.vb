@@ -41,11 +41,8 @@ Module Startup
     Private Delegate Sub SafeApplicationThreadException(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
 
     Sub Main()
-        Dim myStartupForm As New MainForm
+        myStartupForm = New MainForm
         myStartupForm.Log = DorroVia.Common.InfrastructureServices.Log4Net.LocalLogger.Get(Nothing)
-        ' The local above shadows the module field, so the form is copied here for the exception
-        ' handlers to reach.
-        Startup.myStartupForm = myStartupForm
         ' Both handlers are attached before Application.Run, so errors raised while the form runs
         ' reach DisplayCustomErrorLogic.
         AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf AppDomain_UnhandledException
