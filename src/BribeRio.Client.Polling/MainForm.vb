@@ -135,10 +135,6 @@ Partial Public Class MainForm
   End Sub
 
   Private Sub frmConsole_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-    Dim currDomain As AppDomain
-
-    currDomain = AppDomain.CurrentDomain
-
     ReportLog("Starting POSLink Client Version:" & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.Build, True)
     Me.Show()
 
