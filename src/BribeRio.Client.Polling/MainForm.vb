@@ -53,7 +53,7 @@ Partial Public Class MainForm
   Public Const conGenSection As String = "GENERAL"
   Public Const conHttpSection As String = "HTTP"
   Public Const conFileSection As String = "FILE"
-  Public Const POSORDERBRIDGE_SECTIONSection As String = "POSORDERBRIDGE"
+  Public Const conPOSOrderBridgeSection As String = "POSORDERBRIDGE"
 
   Private WithEvents m_inStoreServicesFulfillment As Transport.IRequestListener = Nothing
 
@@ -433,8 +433,8 @@ Partial Public Class MainForm
     End If
     gloHTTPRequestTimeOut = AppCfg.GetInt32(conHttpSection, "REQUESTTIMEOUT", 60)
 
-    gloOrderBridgePath = AppCfg.GetValue(POSORDERBRIDGE_SECTIONSection, "PGMPATH")
-    gloOrderBridgeVer = AppCfg.GetValue(POSORDERBRIDGE_SECTIONSection, "VERSION")
+    gloOrderBridgePath = AppCfg.GetValue(conPOSOrderBridgeSection, "PGMPATH")
+    gloOrderBridgeVer = AppCfg.GetValue(conPOSOrderBridgeSection, "VERSION")
 
     If licenseCheckRequested Then
       CheckLicense(AppCfg.GetInt32("LTT", "P1"))
