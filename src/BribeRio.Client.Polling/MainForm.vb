@@ -1889,7 +1889,7 @@ HttpError:
     End Sub
 
 
-    Private Function m_webServicesFulfillment_RequestReceived(serviceRequest As IServiceRequest) As IServiceResponse Handles m_inStoreServicesFulfillment.FulfillRequest
+    Private Function m_inStoreServicesFulfillment_FulfillRequest(serviceRequest As IServiceRequest) As IServiceResponse Handles m_inStoreServicesFulfillment.FulfillRequest
         Try
             ' convert request contents into an XML document
             If String.IsNullOrEmpty(serviceRequest.RequestContents) Then
