@@ -1806,12 +1806,12 @@ HttpError:
 
 
     End Function
-    Public Function ProcessPosAddCheckRequest(orderId As String, orderData As String, thisRequest As String) As String
+    Public Function ProcessPosAddCheckRequest(orderId As String, orderMode As String, thisRequest As String) As String
         Try
-            ReportLog("Processing Order: " & orderId & " Order Mode: " & orderData)
+            ReportLog("Processing Order: " & orderId & " Order Mode: " & orderMode)
             Return UsePOSBridge(PosBridgeMethod.SubmitOrders, thisRequest)
         Catch ex As Exception
-            ReportErr(String.Format("processPOSAddCheckRequest({0},{1},{2}): {3} #{4}", orderId, orderData, thisRequest, Err.Description, Hex(Err.Number)))
+            ReportErr(String.Format("processPOSAddCheckRequest({0},{1},{2}): {3} #{4}", orderId, orderMode, thisRequest, Err.Description, Hex(Err.Number)))
         End Try
 
         Return String.Empty
