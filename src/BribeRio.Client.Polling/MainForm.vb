@@ -1139,7 +1139,7 @@ updateError:
         Dim tmpDouble As Double
         Dim AddCheckElem As XmlElement
         Dim AddCheckDoc As XmlDocument
-        Dim intStatus As String
+        Dim tmpItemErrors As String
         Dim idxCheck As Integer
         Dim extCheckID As String
         Dim POSCheckID As String = String.Empty
@@ -1212,13 +1212,13 @@ updateError:
 
                         POSCheckID = ""
                         tmpSystemErrors = ""
-                        intStatus = ""
+                        tmpItemErrors = ""
                         tmpTenderErrRsps = ""
                         On Error Resume Next
                         requestStepNum = 7
                         POSCheckID = AddCheckElem.GetAttribute("INTCHECKID")
                         tmpSystemErrors = AddCheckElem.GetAttribute("SYSTEMERRORS")
-                        intStatus = AddCheckElem.GetAttribute("ITEMERRORS")
+                        tmpItemErrors = AddCheckElem.GetAttribute("ITEMERRORS")
                         tmpTenderErrRsps = AddCheckElem.GetAttribute("TENDERERRORS")
                         tmpDouble = 0.0#
                         tmpString = ""
@@ -1233,7 +1233,7 @@ updateError:
                         End If
                         gloCheckResponsesElem.AppendChild(gloCheckResponsesElem.OwnerDocument.ImportNode(AddCheckElem, True))
 
-                        ReportLog("Result: Order:" & extCheckID & " Check:" & POSCheckID & " Sys Errors:" & tmpSystemErrors & " Item Errors:" & intStatus & " Tender Errors:" & tmpTenderErrRsps & " Check Total:" & Format(tmpDouble, "0.00"))
+                        ReportLog("Result: Order:" & extCheckID & " Check:" & POSCheckID & " Sys Errors:" & tmpSystemErrors & " Item Errors:" & tmpItemErrors & " Tender Errors:" & tmpTenderErrRsps & " Check Total:" & Format(tmpDouble, "0.00"))
                         requestStepNum = 8
                         tmpErrList = AddCheckDoc.GetElementsByTagName("ERRORS")
                         If tmpErrList.Count > 0 Then
