@@ -1778,12 +1778,12 @@ XMLError:
 
         Dim xnodes = xdoc.SelectNodes("//ADDTENDER/@CARDID")
 
-        For Each xrtb As XmlAttribute In xnodes
-            Dim cardId = xrtb.Value
+        For Each cardIdAttr As XmlAttribute In xnodes
+            Dim cardId = cardIdAttr.Value
             If cardId.Length > 5 Then
-                xrtb.Value = "*****" & cardId.Substring(cardId.Length - 5)
+                cardIdAttr.Value = "*****" & cardId.Substring(cardId.Length - 5)
             Else
-                xrtb.Value = "*****"
+                cardIdAttr.Value = "*****"
             End If
         Next
 
