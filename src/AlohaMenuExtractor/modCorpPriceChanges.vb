@@ -47,8 +47,7 @@ Module modCorpPriceChanges
         On Error GoTo bye
         step_number = 2
         Dim gloCorpPriceChangeRS As New Recordset
-        ' -1 is the unspecified cursor and lock type, leaving both to the provider.
-        gloCorpPriceChangeRS.Open("PCID", gloConnLTT, -1, -1, CommandTypeEnum.adCmdTable)
+        gloCorpPriceChangeRS.Open("PCID", gloConnLTT, adOpenUnspecified, adLockUnspecified, CommandTypeEnum.adCmdTable)
 
         While Not gloCorpPriceChangeRS.EOF()
 
