@@ -97,7 +97,7 @@ Friend Class clsMenuItem
             Return (m_taxID)
         End Get
         Set(ByVal Value As Short)
-            m_taxID = CShort(Value)
+            m_taxID = Value
         End Set
     End Property
 
@@ -106,7 +106,7 @@ Friend Class clsMenuItem
             Return (m_taxID2)
         End Get
         Set(ByVal Value As Short)
-            m_taxID2 = CShort(Value)
+            m_taxID2 = Value
         End Set
     End Property
 
@@ -115,7 +115,7 @@ Friend Class clsMenuItem
             Return (m_flexTaxID)
         End Get
         Set(ByVal Value As Short)
-            m_flexTaxID = CShort(Value)
+            m_flexTaxID = Value
         End Set
     End Property
 
@@ -124,7 +124,7 @@ Friend Class clsMenuItem
             Return (m_flexTaxID2)
         End Get
         Set(ByVal Value As Short)
-            m_flexTaxID2 = CShort(Value)
+            m_flexTaxID2 = Value
         End Set
     End Property
 
@@ -133,7 +133,7 @@ Friend Class clsMenuItem
             Return (m_vendorTaxID)
         End Get
         Set(ByVal Value As Short)
-            m_vendorTaxID = CShort(Value)
+            m_vendorTaxID = Value
         End Set
     End Property
 
@@ -142,7 +142,7 @@ Friend Class clsMenuItem
             Return (m_surchargeID)
         End Get
         Set(ByVal Value As Short)
-            m_surchargeID = CShort(Value)
+            m_surchargeID = Value
         End Set
     End Property
 
@@ -253,7 +253,7 @@ errHandlerOtherDesc:
         ' Comparing a String to Nothing with = is also true for an empty string, so a blank
         ' description writes no OTHERDESC.
         If ((gloBOHNAME.Length > 0) And Not (otherDesc = Nothing)) Then
-            menuItemElem.setAttribute("OTHERDESC", CStr(otherDesc))
+            menuItemElem.setAttribute("OTHERDESC", otherDesc)
         End If
 
         ' PRICE may be written up to four times below, and each later rule overwrites the earlier
@@ -328,7 +328,7 @@ errHandlerOtherDesc:
                     modgrp = gloAlohaMenu.createElement("MENUITEMMODGRP")
                     modgrp.setAttribute("MODGRPID", CStr(GetModListItem(ctr)))
                     modgrps.appendChild(modgrp)
-                    grpid = CInt(GetModListItem(ctr))
+                    grpid = GetModListItem(ctr)
                     Call addToReferencedModifierGroups(grpid)
                 End If
             Next
