@@ -68,8 +68,8 @@ Module modMenuExtractorFuncs
         getLTTConnStr = thisStr
     End Function
 
-    Public Function setConnectionPath(ByRef cmdline As String) As Boolean
-        gloLTTConnStr = getLTTConnStr(cmdline)
+    Public Function setConnectionPath(ByRef sourceDBPath As String) As Boolean
+        gloLTTConnStr = getLTTConnStr(sourceDBPath)
         setConnectionPath = True
     End Function
     Public Sub addToReferencedMenuItems(ByRef ItemID As Integer)
