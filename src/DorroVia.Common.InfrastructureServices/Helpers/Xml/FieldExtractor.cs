@@ -13,15 +13,15 @@ namespace DorroVia.Common.InfrastructureServices.Helpers.Xml
 			/// is empty, or the conversion fails. Only a missing attribute logs a warning, and a
 			/// failed conversion logs Fatal.
 			/// </summary>
-			public static T ExtractField(XmlElement value, string fieldName, ILog validLogger)
+			public static T ExtractField(XmlElement element, string fieldName, ILog logger)
 			{
 				var returnedValue = default(T);
-				if (value != null)
+				if (element != null)
 				{
-					XmlAttribute attribute = value.GetAttributeNode(fieldName);
+					XmlAttribute attribute = element.GetAttributeNode(fieldName);
 					if (attribute == null)
 					{
-						validLogger.WarnFormat("Field {0} Missing For Element {1}", fieldName, value.Name);
+						logger.WarnFormat("Field {0} Missing For Element {1}", fieldName, element.Name);
 					}
 					else if (attribute.Value.Length > 0)
 					{
@@ -45,7 +45,7 @@ namespace DorroVia.Common.InfrastructureServices.Helpers.Xml
 						}
 						catch ( Exception ex )
 						{
-							validLogger.Fatal( ex );
+							logger.Fatal( ex );
 						}
 					}
 				}
@@ -57,32 +57,32 @@ namespace DorroVia.Common.InfrastructureServices.Helpers.Xml
 		/// This name hides System.String inside this class, so other members here cannot refer to
 		/// that type by its short name.
 		/// </summary>
-		public static string String(XmlElement value, string fieldName, ILog validLogger)
+		public static string String(XmlElement element, string fieldName, ILog logger)
 		{
-			return GenericHelper<string>.ExtractField(value, fieldName, validLogger);
+			return GenericHelper<string>.ExtractField(element, fieldName, logger);
 		}
 
-		public static DateTime? NullableDateTime(XmlElement value, string fieldName, ILog validLogger)
+		public static DateTime? NullableDateTime(XmlElement element, string fieldName, ILog logger)
 		{
-			return GenericHelper<DateTime?>.ExtractField(value, fieldName, validLogger);
+			return GenericHelper<DateTime?>.ExtractField(element, fieldName, logger);
 		}
 
-		public static int? NullableInt(XmlElement value, string fieldName, ILog validLogger)
+		public static int? NullableInt(XmlElement element, string fieldName, ILog logger)
 		{
-			return GenericHelper<int?>.ExtractField(value, fieldName, validLogger);
+			return GenericHelper<int?>.ExtractField(element, fieldName, logger);
 		}
 
-		public static decimal? NullableDecimal(XmlElement value, string fieldName, ILog validLogger)
+		public static decimal? NullableDecimal(XmlElement element, string fieldName, ILog logger)
 		{
-			return GenericHelper<decimal?>.ExtractField(value, fieldName, validLogger);
+			return GenericHelper<decimal?>.ExtractField(element, fieldName, logger);
 		}
 
 		/// <summary>
 		/// A missing or bad value gives 0, which cannot be told apart from a real 0.
 		/// </summary>
-		public static int Int(XmlElement value, string fieldName, ILog validLogger)
+		public static int Int(XmlElement element, string fieldName, ILog logger)
 		{
-			return GenericHelper<int>.ExtractField(value, fieldName, validLogger);
+			return GenericHelper<int>.ExtractField(element, fieldName, logger);
 		}
 	}
 }
