@@ -95,7 +95,7 @@ namespace DorroVia.Common.InfrastructureServices.Menus
         // ORDER MODES
         public const string ORDERMODES_NODE_NAME = "ORDERMODES";
         
-        // ORDER MODES
+        // ORDER MODE
         public const string ORDERMODE_NODE_NAME = "ORDERMODE";
         public const string ORDERMODE_NODE_ATTR_MODEID = "MODEID";
         public const string ORDERMODE_NODE_ATTR_DESC = "DESC";
