@@ -68,8 +68,7 @@ namespace DorroVia.Common.InfrastructureServices.Helpers.Xml
 					{
 						// Exceptions from the constructor also end up in the catch, and the whole
 						// list is dropped as null.
-						var instance = (TConcrete) typeConstructor.Invoke(new Object[] {element, logger});
-						returnedValue.Add(instance);
+						returnedValue.Add((TConcrete) typeConstructor.Invoke(new Object[] {element, logger}));
 					}
 				}
 
