@@ -15,7 +15,7 @@ Public Class POSBridgeProviderCollection
         End Try
     End Sub
 
-    Default ReadOnly Property POSBridgeProviderBase(ByVal name As String) As POSBridgeProviderBase
+    Default Shadows ReadOnly Property Item(ByVal name As String) As POSBridgeProviderBase
         Get
             Dim aProvider As POSBridgeProviderBase = Nothing
             ' The base lookup returns Nothing for an unknown name. In that case this indexer
