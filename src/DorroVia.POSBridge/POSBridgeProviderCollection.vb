@@ -17,14 +17,9 @@ Public Class POSBridgeProviderCollection
 
     Default Shadows ReadOnly Property Item(ByVal name As String) As POSBridgeProviderBase
         Get
-            Dim aProvider As POSBridgeProviderBase = Nothing
             ' The base lookup returns Nothing for an unknown name. In that case this indexer
             ' also returns Nothing instead of throwing.
-            Dim obj As Object = MyBase.Item(name)
-            If obj IsNot Nothing Then
-                aProvider = CType(obj, POSBridgeProviderBase)
-            End If
-            Return aProvider
+            Return CType(MyBase.Item(name), POSBridgeProviderBase)
         End Get
     End Property
 
