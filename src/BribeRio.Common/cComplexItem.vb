@@ -137,12 +137,12 @@ Public Class cMenuItems
         Catch ex As Exception
         End Try
     End Sub
-    Public Function getMenuItemsElem(ByVal currDoc As XmlDocument, Optional ByVal onlyWithModifierGroupa As Boolean = True) As XmlElement
+    Public Function getMenuItemsElem(ByVal currDoc As XmlDocument, Optional ByVal onlyWithModifierGroups As Boolean = True) As XmlElement
         Dim currMenuItemsElem As XmlElement = currDoc.CreateElement("MENUITEMS")
         Dim currMenuItem As cMenuItem
         For Each currMenuItem In MenuItems
             ' Unless the caller passes False, items with no modifiers are left out of the output.
-            If Not onlyWithModifierGroupa OrElse currMenuItem.MenuItemModifiers.Count > 0 Then
+            If Not onlyWithModifierGroups OrElse currMenuItem.MenuItemModifiers.Count > 0 Then
                 currMenuItemsElem.AppendChild(currMenuItem.getMenuItemElem(currDoc))
             End If
         Next
