@@ -1,5 +1,5 @@
 -- Stand-in for the Dinerware POS's SQL Server database: the four tables that the configuration
--- program's pick-lists read (008 frmMain.2.vb), as a SQLite script for the SQLite ODBC driver
+-- program's pick-lists read (008 frmMain.Startup.vb), as a SQLite script for the SQLite ODBC driver
 -- registered under the driver name "SQL Server". Build the file: sqlite3 dinerware.db < dinerware.sql
 create table employees (i_employee_id int, s_name varchar(50));
 insert into employees values (1, 'Manager');
