@@ -245,18 +245,18 @@ Partial Friend Class frmMain
                     Me.Text = Me.Text & " - Aloha (COM)"
                     ' Only the tabs of the active till stay visible. The POS-type chooser is
                     ' removed once the type is known.
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_POSType)
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_Dinerware)
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_Micros)
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_PaymentRetrieval)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_POSType)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_Dinerware)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_Micros)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_PaymentRetrieval)
 
                 Case "DINERWARE"
                     rbDinerWare.Checked = True
                     Me.Text = Me.Text & " - Dinerware"
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_POSType)
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_Aloha)
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_Micros)
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_PaymentRetrieval)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_POSType)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_Aloha)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_Micros)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_PaymentRetrieval)
 
                     'Set up DB connection string
                     Call setDinerwareDBConnectionStrings(gloDinerwareDBConnectionString)
@@ -265,10 +265,10 @@ Partial Friend Class frmMain
                 Case "MICROS3700"
                     rbM3700.Checked = True
                     Me.Text = Me.Text & " - Micros 3700"
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_POSType)
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_Dinerware)
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_Aloha)
-                    _SSTab1.TabPages.Remove(_SSTab1_TabPage_PaymentRetrieval)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_POSType)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_Dinerware)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_Aloha)
+                    SSTab1.TabPages.Remove(_SSTab1_TabPage_PaymentRetrieval)
 
             End Select
 
