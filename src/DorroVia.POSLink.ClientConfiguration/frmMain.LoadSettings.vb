@@ -428,10 +428,9 @@ Partial Friend Class frmMain
         Dim cb As ComboBox
         Dim item As cDisplayItem
 
-        ' Style 4 asks Yes/No, and 7 is the No result. Declining leaves the combo on the new
-        ' choice while the text box keeps the previous ID.
-        tChk = MsgBox("Are you sure you want to change this value?", 4, "Change Value?")
-        If tChk = 7 Then Exit Sub
+        ' Declining leaves the combo on the new choice while the text box keeps the previous ID.
+        tChk = MsgBox("Are you sure you want to change this value?", MsgBoxStyle.YesNo, "Change Value?")
+        If tChk = MsgBoxResult.No Then Exit Sub
 
         cb = CType(sender, System.Windows.Forms.ComboBox)
         item = CType(cb.Items(cb.SelectedIndex), cDisplayItem)
@@ -444,8 +443,8 @@ Partial Friend Class frmMain
         Dim cb As ComboBox
         Dim item As cDisplayItem
 
-        tChk = MsgBox("Are you sure you want to change this value?", 4, "Change Value?")
-        If tChk = 7 Then Exit Sub
+        tChk = MsgBox("Are you sure you want to change this value?", MsgBoxStyle.YesNo, "Change Value?")
+        If tChk = MsgBoxResult.No Then Exit Sub
 
         cb = CType(sender, System.Windows.Forms.ComboBox)
         item = CType(cb.Items(cb.SelectedIndex), cDisplayItem)
@@ -458,8 +457,8 @@ Partial Friend Class frmMain
         Dim cb As ComboBox
         Dim item As cDisplayItem
 
-        tChk = MsgBox("Are you sure you want to change this value?", 4, "Change Value?")
-        If tChk = 7 Then Exit Sub
+        tChk = MsgBox("Are you sure you want to change this value?", MsgBoxStyle.YesNo, "Change Value?")
+        If tChk = MsgBoxResult.No Then Exit Sub
 
         cb = CType(sender, System.Windows.Forms.ComboBox)
         item = CType(cb.Items(cb.SelectedIndex), cDisplayItem)
@@ -472,8 +471,8 @@ Partial Friend Class frmMain
         Dim cb As ComboBox
         Dim item As cDisplayItem
 
-        tChk = MsgBox("Are you sure you want to change this value?", 4, "Change Value?")
-        If tChk = 7 Then Exit Sub
+        tChk = MsgBox("Are you sure you want to change this value?", MsgBoxStyle.YesNo, "Change Value?")
+        If tChk = MsgBoxResult.No Then Exit Sub
 
         cb = CType(sender, System.Windows.Forms.ComboBox)
         item = CType(cb.Items(cb.SelectedIndex), cDisplayItem)
@@ -496,7 +495,7 @@ Partial Friend Class frmMain
                     ' found, so the not-found message is not shown.
                     Dim tChk = MsgBox("You are requesting to terminate all instances of Aloha FOH " & _
                                       "(QS and/or TS) on this computer.  This should only be done to " & _
-                                      "correct a problem.  Are you sure you want to do this?", 4, _
+                                      "correct a problem.  Are you sure you want to do this?", MsgBoxStyle.YesNo, _
                                       "CONFIRM ALOHA TERMINATE REQUEST")
                     If tChk = MsgBoxResult.Yes Then
                         ' If Kill throws, for example on denied access, the Catch below ends the
