@@ -53,8 +53,8 @@ Partial Friend Class frmMain
             txtDefaultTableID.Text = oAppSettings.GetInt32("ALOHAINT", "DEFAULTTBLID", 0).ToString()
             ' Printer IDs are read as plain text, not through GetInt32, so a non-numeric value is
             ' shown as stored.
-            txtDelPtrID.Text = oAppSettings.GetValue("ALOHAINT", "DELTICKETPRINTERID").ToString()
-            txtMsgPtrID.Text = oAppSettings.GetValue("ALOHAINT", "MSGPRINTERID").ToString()
+            txtDelPtrID.Text = oAppSettings.GetValue("ALOHAINT", "DELTICKETPRINTERID")
+            txtMsgPtrID.Text = oAppSettings.GetValue("ALOHAINT", "MSGPRINTERID")
             txtContactMenuItemID.Text = oAppSettings.GetInt32("ALOHAINT", "CONTACTMENUITEMID", 0).ToString()
             txtOpenMenuItemID.Text = oAppSettings.GetInt32("ALOHAINT", "OPENITEMID", 0).ToString()
             txtPayApproveTimeout.Text = oAppSettings.GetInt32("ALOHAINT", "PAYAPPROVETIMEOUT", 60).ToString()

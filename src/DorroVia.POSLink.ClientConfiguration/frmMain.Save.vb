@@ -46,7 +46,7 @@ Partial Friend Class frmMain
         ' IsNumeric also accepts values such as "2.5" or " 3", so the stored level is numeric but
         ' not always a whole number. Anything else is replaced with "0", and the text box is
         ' updated too, even if a later check rejects the save.
-        If Not IsNumeric(txtDebugLevel.Text) Then txtDebugLevel.Text = 0.ToString
+        If Not IsNumeric(txtDebugLevel.Text) Then txtDebugLevel.Text = "0"
         settings.SetValue("GENERAL", "DEBUGLEVEL", txtDebugLevel.Text)
 
         settings.SetValue("ALOHAINT", "COMEMPID", Trim(txtEmpID.Text))
@@ -182,8 +182,8 @@ Partial Friend Class frmMain
 
         settings.SetValue("DINERWARE", "INTERNET_EMPLOYEE_ID", txtDinerwareSysUser.Text.Trim)
         settings.SetValue("DINERWARE", "MESSAGE_MENU_ITEM_ID", txtDinerwareMessageMenuItemID.Text.Trim)
-        settings.SetValue("DINERWARE", "EXTERNAL_PAYMENT_TENDER_ID", txtDinerwareExternalPaymentTenderID.Text.ToString.Trim)
-        settings.SetValue("DINERWARE", "CASH_TENDER_ID", txtDinerwareCashTenderID.Text.ToString.Trim)
+        settings.SetValue("DINERWARE", "EXTERNAL_PAYMENT_TENDER_ID", txtDinerwareExternalPaymentTenderID.Text.Trim)
+        settings.SetValue("DINERWARE", "CASH_TENDER_ID", txtDinerwareCashTenderID.Text.Trim)
 
         Dim i As Integer
         ' Builds a comma-separated list of the ItemIDs of the checked categories, in list order.

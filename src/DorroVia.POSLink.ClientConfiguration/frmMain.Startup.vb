@@ -233,7 +233,7 @@ Partial Friend Class frmMain
 
         SSTab1.SelectedIndex = 0
 
-        lblVersion.Text = "VER " + System.Windows.Forms.Application.ProductVersion.ToString()
+        lblVersion.Text = "VER " + System.Windows.Forms.Application.ProductVersion
 
     End Sub
 
