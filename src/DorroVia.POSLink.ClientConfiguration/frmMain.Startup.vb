@@ -239,12 +239,12 @@ Partial Friend Class frmMain
 
     Private Function LoadSubMenus() As Boolean
 
-        Dim m_success As Boolean = True
+        Dim success As Boolean = True
 
-        Dim ixIberdir As String = Environ("IBERDIR")
+        Dim sIberdir As String = Environ("IBERDIR")
         ' The Visual FoxPro provider reads the DATA folder under IBERDIR; for example,
         ' IBERDIR=C:\Aloha gives Data Source=C:\Aloha\DATA\.
-        Dim sConnString As String = String.Format("Provider=VFPOLEDB;Data Source={0}\;Collating Sequence=general", System.IO.Path.Combine(ixIberdir, "DATA"))
+        Dim sConnString As String = String.Format("Provider=VFPOLEDB;Data Source={0}\;Collating Sequence=general", System.IO.Path.Combine(sIberdir, "DATA"))
 
         Dim oConn As OleDb.OleDbConnection = Nothing
         Dim oComm As OleDb.OleDbCommand = Nothing
@@ -270,7 +270,7 @@ Partial Friend Class frmMain
 
         Catch ex As Exception
             Log.Fatal(ex)
-            m_success = False
+            success = False
         Finally
             ' Release the reader before the command and the command before the connection.
             If Not IsNothing(oReader) Then
@@ -287,14 +287,14 @@ Partial Friend Class frmMain
             End If
         End Try
 
-        Return m_success
+        Return success
 
     End Function
 
     Private Function IsPOSAloha() As Boolean
-        Dim ixIberdir As String = Environ("IBERDIR")
+        Dim sIberdir As String = Environ("IBERDIR")
         ' Aloha is assumed only when IBERDIR names a directory that exists.
-        Return Not IsNothing(ixIberdir) AndAlso System.IO.Directory.Exists(ixIberdir)
+        Return Not IsNothing(sIberdir) AndAlso System.IO.Directory.Exists(sIberdir)
     End Function
 
     Private Sub chkCustForm_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkCustForm.CheckStateChanged
