@@ -201,8 +201,8 @@ Partial Friend Class frmMain
             txtDinerwareMessageMenuItemID.Text = oAppSettings.GetValue("DINERWARE", "MESSAGE_MENU_ITEM_ID").Trim()
             txtDinerwareExternalPaymentTenderID.Text = oAppSettings.GetValue("DINERWARE", "EXTERNAL_PAYMENT_TENDER_ID").Trim()
             txtDinerwareCashTenderID.Text = oAppSettings.GetValue("DINERWARE", "CASH_TENDER_ID").Trim()
-            ' This goes into a global rather than a control, so other code can read the screen
-            ' categories without this form.
+            ' This goes into a field rather than a control; the screen category list checks the
+            ' saved ids from it when it is filled.
             gloDinerwareScreenCats = oAppSettings.GetValue("DINERWARE", "MENU_EXTRACTION_SCREEN_CATEGORIES").Trim()
 
             ' Micros Configuration Information 

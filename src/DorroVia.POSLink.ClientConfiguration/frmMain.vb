@@ -23,8 +23,8 @@ Partial Class frmMain
     Private components As System.ComponentModel.IContainer
 
     ''' <summary>
-    ''' These four fields are Public, so code outside the assembly can reach them, unlike the Friend
-    ''' fields below. ToolTip1 lacks WithEvents, so Handles clauses cannot bind to its events.
+    ''' These four fields are Public, unlike the Friend fields below. ToolTip1 lacks WithEvents, so
+    ''' Handles clauses cannot bind to its events.
     ''' </summary>
     Public ToolTip1 As System.Windows.Forms.ToolTip
     ''' <summary>
