@@ -886,7 +886,7 @@ ErrorHandler:
 
 
         xmlCurrElem = xdoc.CreateElement("DOCTYPE")
-        xmlCurrElem.InnerText = CStr(2)
+        xmlCurrElem.InnerText = "2"
         xmlReportElem.AppendChild(xmlCurrElem)
 
         xmlPrinterElem = xdoc.CreateElement("PRINTER")
@@ -901,10 +901,10 @@ ErrorHandler:
 
         xmlPrintStyleElem = xdoc.CreateElement("PRINTSTYLE")
         xmlCurrElem = xdoc.CreateElement("CPI")
-        xmlCurrElem.InnerText = CStr(0)
+        xmlCurrElem.InnerText = "0"
         xmlPrintStyleElem.AppendChild(xmlCurrElem)
         xmlCurrElem = xdoc.CreateElement("STYLE")
-        xmlCurrElem.InnerText = CStr(7)
+        xmlCurrElem.InnerText = "7"
         xmlPrintStyleElem.AppendChild(xmlCurrElem)
         xmlCommandsElem.AppendChild(xmlPrintStyleElem)
 
@@ -918,10 +918,10 @@ ErrorHandler:
 
         xmlPrintStyleElem = xdoc.CreateElement("PRINTSTYLE")
         xmlCurrElem = xdoc.CreateElement("CPI")
-        xmlCurrElem.InnerText = CStr(1)
+        xmlCurrElem.InnerText = "1"
         xmlPrintStyleElem.AppendChild(xmlCurrElem)
         xmlCurrElem = xdoc.CreateElement("STYLE")
-        xmlCurrElem.InnerText = CStr(1)
+        xmlCurrElem.InnerText = "1"
         xmlPrintStyleElem.AppendChild(xmlCurrElem)
         xmlCommandsElem.AppendChild(xmlPrintStyleElem)
 
@@ -965,16 +965,16 @@ ErrorHandler:
         xmlCommandsElem.AppendChild(xmlCurrElem)
 
         xmlCurrElem = xdoc.CreateElement("POSTLINEFEEDS")
-        xmlCurrElem.InnerText = CStr(3)
+        xmlCurrElem.InnerText = "3"
         xmlCommandsElem.AppendChild(xmlCurrElem)
         xmlCurrElem = xdoc.CreateElement("LINEFEED")
-        xmlCurrElem.InnerText = CStr(1)
+        xmlCurrElem.InnerText = "1"
         xmlCommandsElem.AppendChild(xmlCurrElem)
         xmlCurrElem = xdoc.CreateElement("CUT")
         xmlCurrElem.InnerText = "PARTIAL"
         xmlCommandsElem.AppendChild(xmlCurrElem)
         xmlCurrElem = xdoc.CreateElement("POSTLINEFEEDS")
-        xmlCurrElem.InnerText = CStr(1)
+        xmlCurrElem.InnerText = "1"
         xmlCommandsElem.AppendChild(xmlCurrElem)
 
         ' The same document is sent once per comma-separated printer number; only the PRINTER text
@@ -1024,7 +1024,7 @@ ErrorHandler:
 
 
             xmlCurrElem = xdoc.CreateElement("DOCTYPE")
-            xmlCurrElem.InnerText = CStr(2)
+            xmlCurrElem.InnerText = "2"
             xmlReportElem.AppendChild(xmlCurrElem)
 
             xmlPrinterElem = xdoc.CreateElement("PRINTER")
@@ -1039,10 +1039,10 @@ ErrorHandler:
 
             xmlPrintStyleElem = xdoc.CreateElement("PRINTSTYLE")
             xmlCurrElem = xdoc.CreateElement("CPI")
-            xmlCurrElem.InnerText = CStr(0)
+            xmlCurrElem.InnerText = "0"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("STYLE")
-            xmlCurrElem.InnerText = CStr(7)
+            xmlCurrElem.InnerText = "7"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCommandsElem.AppendChild(xmlPrintStyleElem)
 
@@ -1056,10 +1056,10 @@ ErrorHandler:
 
             xmlPrintStyleElem = xdoc.CreateElement("PRINTSTYLE")
             xmlCurrElem = xdoc.CreateElement("CPI")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("STYLE")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCommandsElem.AppendChild(xmlPrintStyleElem)
 
@@ -1111,16 +1111,16 @@ ErrorHandler:
             xmlCommandsElem.AppendChild(xmlCurrElem)
 
             xmlCurrElem = xdoc.CreateElement("POSTLINEFEEDS")
-            xmlCurrElem.InnerText = CStr(3)
+            xmlCurrElem.InnerText = "3"
             xmlCommandsElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("LINEFEED")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlCommandsElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("CUT")
             xmlCurrElem.InnerText = "PARTIAL"
             xmlCommandsElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("POSTLINEFEEDS")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlCommandsElem.AppendChild(xmlCurrElem)
 
             printerArray = Split(gloMsgPrinterList, ",")
@@ -1173,7 +1173,7 @@ ErrorHandler:
 
 
             xmlCurrElem = xdoc.CreateElement("DOCTYPE")
-            xmlCurrElem.InnerText = CStr(2)
+            xmlCurrElem.InnerText = "2"
             xmlReportElem.AppendChild(xmlCurrElem)
 
             xmlPrinterElem = xdoc.CreateElement("PRINTER")
@@ -1188,10 +1188,10 @@ ErrorHandler:
 
             xmlPrintStyleElem = xdoc.CreateElement("PRINTSTYLE")
             xmlCurrElem = xdoc.CreateElement("CPI")
-            xmlCurrElem.InnerText = CStr(0)
+            xmlCurrElem.InnerText = "0"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("STYLE")
-            xmlCurrElem.InnerText = CStr(7)
+            xmlCurrElem.InnerText = "7"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCommandsElem.AppendChild(xmlPrintStyleElem)
 
@@ -1205,10 +1205,10 @@ ErrorHandler:
 
             xmlPrintStyleElem = xdoc.CreateElement("PRINTSTYLE")
             xmlCurrElem = xdoc.CreateElement("CPI")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("STYLE")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCommandsElem.AppendChild(xmlPrintStyleElem)
 
@@ -1296,16 +1296,16 @@ ErrorHandler:
             xmlCommandsElem.AppendChild(xmlCurrElem)
 
             xmlCurrElem = xdoc.CreateElement("POSTLINEFEEDS")
-            xmlCurrElem.InnerText = CStr(3)
+            xmlCurrElem.InnerText = "3"
             xmlCommandsElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("LINEFEED")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlCommandsElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("CUT")
             xmlCurrElem.InnerText = "PARTIAL"
             xmlCommandsElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("POSTLINEFEEDS")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlCommandsElem.AppendChild(xmlCurrElem)
 
             printerArray = Split(gloMsgPrinterList, ",")
@@ -1354,7 +1354,7 @@ ErrorHandler:
 
 
             xmlCurrElem = xdoc.CreateElement("DOCTYPE")
-            xmlCurrElem.InnerText = CStr(2)
+            xmlCurrElem.InnerText = "2"
             xmlReportElem.AppendChild(xmlCurrElem)
 
             xmlPrinterElem = xdoc.CreateElement("PRINTER")
@@ -1369,10 +1369,10 @@ ErrorHandler:
 
             xmlPrintStyleElem = xdoc.CreateElement("PRINTSTYLE")
             xmlCurrElem = xdoc.CreateElement("CPI")
-            xmlCurrElem.InnerText = CStr(0)
+            xmlCurrElem.InnerText = "0"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("STYLE")
-            xmlCurrElem.InnerText = CStr(7)
+            xmlCurrElem.InnerText = "7"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCommandsElem.AppendChild(xmlPrintStyleElem)
 
@@ -1386,10 +1386,10 @@ ErrorHandler:
 
             xmlPrintStyleElem = xdoc.CreateElement("PRINTSTYLE")
             xmlCurrElem = xdoc.CreateElement("CPI")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("STYLE")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlPrintStyleElem.AppendChild(xmlCurrElem)
             xmlCommandsElem.AppendChild(xmlPrintStyleElem)
 
@@ -1475,16 +1475,16 @@ ErrorHandler:
             xmlCommandsElem.AppendChild(xmlCurrElem)
 
             xmlCurrElem = xdoc.CreateElement("POSTLINEFEEDS")
-            xmlCurrElem.InnerText = CStr(3)
+            xmlCurrElem.InnerText = "3"
             xmlCommandsElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("LINEFEED")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlCommandsElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("CUT")
             xmlCurrElem.InnerText = "PARTIAL"
             xmlCommandsElem.AppendChild(xmlCurrElem)
             xmlCurrElem = xdoc.CreateElement("POSTLINEFEEDS")
-            xmlCurrElem.InnerText = CStr(1)
+            xmlCurrElem.InnerText = "1"
             xmlCommandsElem.AppendChild(xmlCurrElem)
 
             printerArray = Split(gloMsgPrinterList, ",")

@@ -36,7 +36,7 @@ Public Class clsSyreRioChit1
             xeltCommand.AppendChild(xeltCommands)
 
             xeltItem = xmldoc.CreateElement(TAG_DOCTYPE)
-            xeltItem.InnerText = CStr(2)
+            xeltItem.InnerText = "2"
             xeltCommand.AppendChild(xeltItem)
 
             ' Left empty here and filled once per printer in the send loop, so the same document
