@@ -41,7 +41,7 @@ Module Helpers
         Try
             ' Returns 0 when no check or table is found, or when TABLE_ID is not a whole number,
             ' because CInt throws and the Catch logs it.
-            targetObjectEnum = alohaDepot.FindObjectFromId(540, alohaInternalCheckId)
+            targetObjectEnum = alohaDepot.FindObjectFromId(INTERNAL_CHECKS, alohaInternalCheckId)
             If Not targetObjectEnum Is Nothing Then
                 targetObject = targetObjectEnum.First()
                 If Not targetObject Is Nothing Then

@@ -415,7 +415,7 @@ Partial Class clsAlohaCheck
                         reportDebug(4, "Applying Pizza Half MOD Item: " & msgCodeID & " For:" & CurrentModHalf)
                         ' -999999999 is the price passed when none is supplied; the PRICE step
                         ' below uses the same value and labels it "POS Price".
-                        retAlohaEntryID = gloAlohaCmd.ModItem(gloInterfaceCredentials.COMTermID, parentEntryID, msgCodeID, "", -999999999, 1)
+                        retAlohaEntryID = gloAlohaCmd.ModItem(gloInterfaceCredentials.COMTermID, parentEntryID, msgCodeID, "", -999999999, AlohaInterface.ModCodeType.MOD_WITH)
                     Catch currErrExc As Exception
                         currRawErrNum = Err.Number
                         ItemErrors = ItemErrors + 1
@@ -521,17 +521,17 @@ Partial Class clsAlohaCheck
                     ' Example: code 2 for "ONIONS" adds "%  NO ONIONS" to ModList, and code 1 adds
                     ' "%  ONIONS". A code not listed adds "%ONIONS" with no prefix.
                     Select Case aloahModCode
-                        Case 1
+                        Case AlohaInterface.ModCodeType.MOD_WITH
                             SubtractText = "  "
-                        Case 2 'NO
+                        Case AlohaInterface.ModCodeType.MOD_NO
                             SubtractText = "  NO "
-                        Case 3 'EXTRA
+                        Case AlohaInterface.ModCodeType.MOD_EXTRA
                             SubtractText = "  EXTRA "
-                        Case 4 'SIDE
+                        Case AlohaInterface.ModCodeType.MOD_SIDE
                             SubtractText = "  SIDE "
-                        Case 14 'LIGHT
+                        Case AlohaInterface.ModCodeType.MOD_LIGHT
                             SubtractText = "  LIGHT "
-                        Case 15 'HEAVY
+                        Case AlohaInterface.ModCodeType.MOD_HEAVY
                             SubtractText = "  HEAVY "
                     End Select
                     If addModToObj Then
@@ -624,7 +624,7 @@ Partial Class clsAlohaCheck
             Try
                 currModCode = Trim(xeltMod.GetAttribute("MODCODE"))
                 aloahModCode = CInt(currModCode)
-                If aloahModCode = 1 Then
+                If aloahModCode = AlohaInterface.ModCodeType.MOD_WITH Then
                     Continue For
                 End If
             Catch
@@ -1236,7 +1236,7 @@ ErrorHandler:
                 Try
                     modCode = Trim(xelModItem.GetAttribute("MODCODE"))
                     aloahModCode = CInt(modCode)
-                    If aloahModCode = 1 Then
+                    If aloahModCode = AlohaInterface.ModCodeType.MOD_WITH Then
                         Continue For
                     End If
                 Catch exc As Exception
@@ -1417,7 +1417,7 @@ ErrorHandler:
                 Try
                     modCode = Trim(xelModItem.GetAttribute("MODCODE"))
                     aloahModCode = CInt(modCode)
-                    If aloahModCode = 1 Then
+                    If aloahModCode = AlohaInterface.ModCodeType.MOD_WITH Then
                         Continue For
                     End If
                 Catch exc As Exception
@@ -2271,12 +2271,12 @@ ErrorHandler:
 
             checkResponseElement.SetAttribute("ORDERID", getExternalCheckID(intCheckID))
 
-            gloAlohaCmd.SetObjectAttribute(540, intCheckID, "READYTIME", readyTimeNote)
+            gloAlohaCmd.SetObjectAttribute(INTERNAL_CHECKS, intCheckID, "READYTIME", readyTimeNote)
             'This is necessary so OrderItems internal Algorithms can calculate when to print backup receipts.  Each backup receipt has it's own independent 
             'ready time. 
-            gloAlohaCmd.SetObjectAttribute(540, intCheckID, "ORDERID", checkRequest.GetAttribute("ORDERID"))
+            gloAlohaCmd.SetObjectAttribute(INTERNAL_CHECKS, intCheckID, "ORDERID", checkRequest.GetAttribute("ORDERID"))
             If Not String.IsNullOrEmpty(gloOrderOrigin) Then
-                gloAlohaCmd.SetObjectAttribute(540, intCheckID, "ORIGIN", gloOrderOrigin)
+                gloAlohaCmd.SetObjectAttribute(INTERNAL_CHECKS, intCheckID, "ORIGIN", gloOrderOrigin)
             End If
 
             If Not xdoc Is Nothing Then xeltCustomChitCheck.SetAttribute("INTCHECKID", currCheckIDStr)
@@ -2294,11 +2294,11 @@ ErrorHandler:
                     addContactSucceeded = readContactElem(ContactList(0))
 
                     If Not String.IsNullOrEmpty(gloContactFirstName) Then
-                        gloAlohaCmd.SetObjectAttribute(540, intCheckID, "FNAME", gloContactFirstName)
+                        gloAlohaCmd.SetObjectAttribute(INTERNAL_CHECKS, intCheckID, "FNAME", gloContactFirstName)
                     End If
 
                     If Not String.IsNullOrEmpty(gloContactLastName) Then
-                        gloAlohaCmd.SetObjectAttribute(540, intCheckID, "LNAME", gloContactLastName)
+                        gloAlohaCmd.SetObjectAttribute(INTERNAL_CHECKS, intCheckID, "LNAME", gloContactLastName)
                     End If
 
                     If Not xdoc Is Nothing Then
@@ -2537,8 +2537,8 @@ LoginErrorHandler:
             Case 6
                 ' Error 6 is retried 20 times, 15 seconds apart (5 minutes in all), before giving
                 ' up. Resume re-runs the LogIn statement.
-                If retry < 20 Then
-                    Sleep(15000)
+                If retry < conMaxAttemptsToLogin Then
+                    Sleep(conTimeToWaitBetweenLoginAttempts)
                     retry = retry + 1
                     Resume
                 End If

@@ -50,8 +50,7 @@ Friend Class clsAlohaLogin
                 Exit Property
             End If
             On Error Resume Next
-            ' 500 is the employee object type, the same value as INTERNAL_EMPLOYEES.
-            B = alohaDepot.FindObjectFromId(500, intCOMEmployeeID)
+            B = alohaDepot.FindObjectFromId(INTERNAL_EMPLOYEES, intCOMEmployeeID)
             If B Is Nothing Then Exit Property
             objEmp = B.First
             If objEmp Is Nothing Then Exit Property
