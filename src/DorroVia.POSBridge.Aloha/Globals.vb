@@ -8,8 +8,7 @@ Imports System.IO
 ''' </summary>
 Module Globals
     ''' <summary>
-    ''' CreateAndSend compares KITCHENMSG text, trimmed and uppercased, against literals with these
-    ''' exact values. Keep both in step.
+    ''' The pizza-mode half markers. KITCHENMSG text is compared with them trimmed and uppercased.
     ''' </summary>
     Public Const conLeftHalfString As String = "*LEFT HALF*"
     Public Const conRightHalfString As String = "*RIGHT HALF*"

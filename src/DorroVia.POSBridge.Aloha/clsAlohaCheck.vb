@@ -328,9 +328,9 @@ Partial Class clsAlohaCheck
                                 ' "*left half*" is skipped too. processItemMods applies the half
                                 ' as a mod item instead.
                                 Select Case Trim(UCase(currMsg))
-                                    Case "*LEFT HALF*"
+                                    Case conLeftHalfString
                                         'We already processed this with parent item - skip.
-                                    Case "*RIGHT HALF*"
+                                    Case conRightHalfString
                                         'We already processed this with parent item - skip.
                                     Case Else
                                         gloAlohaCmd.ApplySpecialMessage(gloInterfaceCredentials.COMTermID, intCheckID, parentEntryID, currMsg)
@@ -405,9 +405,9 @@ Partial Class clsAlohaCheck
                 If CurrentModHalf <> LastModHalf Then
                     'If not Apply the New Half Size
                     Select Case CurrentModHalf
-                        Case "*LEFT HALF*"
+                        Case conLeftHalfString
                             msgCodeID = gloPizzaLeftHalfModItemID
-                        Case "*RIGHT HALF*"
+                        Case conRightHalfString
                             msgCodeID = gloPizzaRightHalfModItemID
                     End Select
                     'Apply this for next mod - it will not change during mods 

@@ -209,8 +209,8 @@ Public Class clsSyreRioChit1
                         'when the mod was a half, the associated msg is waht is printed for the mod.
                         If Globals.gloPizzaModeEnabled Then
                             Select Case Trim(UCase(str))
-                                Case "*LEFT HALF*"
-                                Case "*RIGHT HALF*"
+                                Case conLeftHalfString
+                                Case conRightHalfString
                                 Case Else
                                     ' Message indent is strItem plus two spaces, so 4 or 6 spaces
                                     ' in total.

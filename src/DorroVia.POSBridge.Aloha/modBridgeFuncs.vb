@@ -14,11 +14,11 @@ Module modBridgeFuncs
 
         For Each msgRow As XmlNode In kitchenMsgs
             msgText = Trim(UCase(msgRow.InnerText))
-            If msgText = "*LEFT HALF*" Then
-                Return "*LEFT HALF*"
+            If msgText = conLeftHalfString Then
+                Return conLeftHalfString
             End If
-            If msgText = "*RIGHT HALF*" Then
-                Return "*RIGHT HALF*"
+            If msgText = conRightHalfString Then
+                Return conRightHalfString
             End If
         Next
         Return ""
@@ -36,11 +36,11 @@ Module modBridgeFuncs
         For Each msgNode In kitchenMsgs
             msgElem = msgNode
             msgText = Trim(UCase(msgElem.GetAttribute("CHITTEXT")))
-            If msgText = "*LEFT HALF*" Then
-                Return "*LEFT HALF*"
+            If msgText = conLeftHalfString Then
+                Return conLeftHalfString
             End If
-            If msgText = "*RIGHT HALF*" Then
-                Return "*RIGHT HALF*"
+            If msgText = conRightHalfString Then
+                Return conRightHalfString
             End If
         Next
         Return ""
