@@ -297,10 +297,10 @@ Partial Public Class AlohaInterface : Implements IDisposable
 
             ' GetTableId scans every employee's open tables for this check. It yields that table's
             ' internal ID, as AddCheck takes it, or 0 when no open table lists the check.
-            Dim orderMode As Integer = GetTableId(internalCheckId, feedback)
+            Dim tableId As Integer = GetTableId(internalCheckId, feedback)
             workingCheck.Dispose()
 
-            newCheckId = IberFuncs.AddCheck(termId, orderMode)
+            newCheckId = IberFuncs.AddCheck(termId, tableId)
 
             ' Moves whatever is selected on termId from the source check to the new one. This is
             ' the only call here that changes the source check.
@@ -322,7 +322,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
     ''' </summary>
     Public Function GetClosedChecks(ByVal feedback As DorroVia.Common.InfrastructureServices.Log4Net.IReport) As List(Of Integer)
 
-        Dim openChecks As List(Of Integer) = New List(Of Integer)
+        Dim closedChecks As List(Of Integer) = New List(Of Integer)
 
         Try
             Dim alohaEmps As AlohaEmployees = New AlohaEmployees(IberDepot.GetEnum(AlohaType.INTERNAL_EMPLOYEES))
@@ -332,7 +332,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
                     For Each closeCheck As AlohaCheck In closeChecks
                         feedback.ReportDebug(25, String.Format("AlohaInterface.GetOpenCheckOnTable; Considering ticket {0}",
                                               closeCheck.ID), False)
-                        openChecks.Add(closeCheck.ID)
+                        closedChecks.Add(closeCheck.ID)
                     Next
                     closeChecks.Dispose()
                 Next
@@ -342,7 +342,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
             feedback.ReportEx(ex)
         End Try
 
-        Return openChecks
+        Return closedChecks
 
     End Function
 
@@ -437,10 +437,10 @@ Partial Public Class AlohaInterface : Implements IDisposable
     ''' TABLEDEF_ID as AlohaCheck.TableID does. Returns 0 when no open table holds the check or the
     ''' scan fails.
     ''' </summary>
-    Public Function GetTableId(ByVal externalTicketId As Integer, ByVal feedback As DorroVia.Common.InfrastructureServices.Log4Net.IReport) As Integer
+    Public Function GetTableId(ByVal internalCheckId As Integer, ByVal feedback As DorroVia.Common.InfrastructureServices.Log4Net.IReport) As Integer
 
         feedback.ReportDebug(25, String.Format("AlohaInterface.GetOpenCheckOnTable(tableNumber={0})",
-            externalTicketId), False)
+            internalCheckId), False)
 
         ' The working list of open checks on the requested table
         Dim openChecks As New List(Of Integer)
@@ -467,7 +467,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
                             ' Enumerate open checks on the table
                             Dim tableChecks As AlohaInterface.AlohaChecks = openTable.OpenChecks
                             For Each tableCheck As AlohaInterface.AlohaCheck In tableChecks
-                                If tableCheck.ID = externalTicketId Then
+                                If tableCheck.ID = internalCheckId Then
                                     myTblId = openTable.ID
                                 End If
                             Next
@@ -499,16 +499,16 @@ Partial Public Class AlohaInterface : Implements IDisposable
         Try
             Dim queues As New AlohaInterface.AlohaQueues(IberDepot.GetEnum(AlohaType.INTERNAL_QUEUES))
             For Each queue As AlohaInterface.AlohaQueue In queues
-                For Each alohaOM As AlohaInterface.AlohaIntTable In queue.IntTables
+                For Each table As AlohaInterface.AlohaIntTable In queue.IntTables
                     ' An error while reading one table's checks is swallowed so the remaining
                     ' tables are still scanned. That table's checks may then be missing from the
                     ' result.
                     Try
                         ' Enumerate open checks on the table
-                        For Each checks As AlohaInterface.AlohaCheck In alohaOM.TableChecks
-                            If Not checks.IsClosed Then
-                                openChecks.Add(checks.ID)
-                                feedback.ReportErr("GetQSOpenChecks - open check:" + checks.ID.ToString, False)
+                        For Each check As AlohaInterface.AlohaCheck In table.TableChecks
+                            If Not check.IsClosed Then
+                                openChecks.Add(check.ID)
+                                feedback.ReportErr("GetQSOpenChecks - open check:" + check.ID.ToString, False)
                             End If
                         Next
                     Catch
@@ -1114,15 +1114,15 @@ Partial Public Class AlohaInterface : Implements IDisposable
         ''' Holds the ID of each head-order table from IntTables. Each wrapper is disposed once its
         ''' ID is read.
         ''' </summary>
-        Public ReadOnly Property CheckIDList As System.Collections.IEnumerable
+        Public ReadOnly Property TableIDList As System.Collections.IEnumerable
             Get
                 Dim list As ArrayList = New ArrayList
-                Dim orderModes As AlohaIntTables = IntTables
-                For Each orderMode As AlohaIntTable In orderModes
-                    list.Add(orderMode.ID)
-                    orderMode.Dispose()
+                Dim tables As AlohaIntTables = IntTables
+                For Each table As AlohaIntTable In tables
+                    list.Add(table.ID)
+                    table.Dispose()
                 Next
-                orderModes.Dispose()
+                tables.Dispose()
 
                 Return (list)
             End Get

@@ -174,23 +174,23 @@ Public Class AlohaPOSBridgeProvider
             feedback.ReportDebug(100, "ForceLogout", False)
 
             Dim xdoc As XmlDocument = New XmlDocument()
-            Dim getActiveEmployeesElements As XmlElement
+            Dim forceLogoutElement As XmlElement
 
             xdoc.LoadXml(requestXml)
 
             ' The result is written as the element's InnerText, replacing its content, and the
             ' whole request is echoed back; without the element the method returns an empty
             ' string.
-            getActiveEmployeesElements = xdoc.SelectSingleNode(String.Format("//{0}", "FORCELOGOUT"))
+            forceLogoutElement = xdoc.SelectSingleNode(String.Format("//{0}", "FORCELOGOUT"))
 
             Dim failReason As String = String.Empty
 
             ' failReason stays empty when LogOut returns False without throwing, so the element's
             ' text is then cleared.
             If ForceLogout(feedback, failReason) Then
-                getActiveEmployeesElements.InnerText = "Terminal Logout Successful"
+                forceLogoutElement.InnerText = "Terminal Logout Successful"
             Else
-                getActiveEmployeesElements.InnerText = failReason
+                forceLogoutElement.InnerText = failReason
             End If
             Return xdoc.OuterXml
         Catch ex As Exception
@@ -761,12 +761,12 @@ LoadXMLError:
         Return loggedIn
 loginError:
         Dim strHex As String
-        Dim sstrError As String
+        Dim strError As String
 
         strHex = Hex(Err.Number)
 
-        sstrError = Err.Description
-        feedback.ReportErr("Aloha POS Order Bridge: ResetTerminal failed:" & sstrError & "#" & strHex, False)
+        strError = Err.Description
+        feedback.ReportErr("Aloha POS Order Bridge: ResetTerminal failed:" & strError & "#" & strHex, False)
         resetIberFuncsInterface()
         Return False
     End Function
