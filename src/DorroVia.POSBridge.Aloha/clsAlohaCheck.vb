@@ -373,7 +373,7 @@ Partial Class clsAlohaCheck
 
         Dim retAlohaEntryID As Integer
         Dim errCode As Integer, currModItemDesc, alohaItemIDStr As String
-        Dim alohaItemID As Int32, aloahModCode As Int32, currGroup As Integer, alohaPrice As Double
+        Dim alohaItemID As Int32, modCodeNum As Int32, currGroup As Integer, alohaPrice As Double
         Dim currModPrice, alohaModCode As String, ModMods As XmlNodeList
         Dim alohaModName, modGroupID As String, ReplaceList As XmlNodeList
         Dim CurrentModHalf, LastModHalf As String, msgCodeID As Integer
@@ -461,7 +461,7 @@ Partial Class clsAlohaCheck
             Try
                 ' MODCODE must parse as an integer. An empty or text value fails the rest of the
                 ' mod list here.
-                aloahModCode = CInt(alohaModCode)
+                modCodeNum = CInt(alohaModCode)
                 currModPrice = ""
             Catch exc As Exception
                 ItemErrors = ItemErrors + 1
@@ -513,14 +513,14 @@ Partial Class clsAlohaCheck
                 If processItemMods Then
                     'Use the extended ModItem call when a modifier group is given so we support Semi Modifiers.
                     If modGroupID <> "" Then
-                        retAlohaEntryID = gloAlohaCmd.ModItemEx(gloInterfaceCredentials.COMTermID, parentEntryID, currGroup, alohaItemID, alohaModName, alohaPrice, aloahModCode)
+                        retAlohaEntryID = gloAlohaCmd.ModItemEx(gloInterfaceCredentials.COMTermID, parentEntryID, currGroup, alohaItemID, alohaModName, alohaPrice, modCodeNum)
                     Else
-                        retAlohaEntryID = gloAlohaCmd.ModItem(gloInterfaceCredentials.COMTermID, parentEntryID, alohaItemID, alohaModName, alohaPrice, aloahModCode)
+                        retAlohaEntryID = gloAlohaCmd.ModItem(gloInterfaceCredentials.COMTermID, parentEntryID, alohaItemID, alohaModName, alohaPrice, modCodeNum)
                     End If
                     Dim SubtractText As String = ""
                     ' Example: code 2 for "ONIONS" adds "%  NO ONIONS" to ModList, and code 1 adds
                     ' "%  ONIONS". A code not listed adds "%ONIONS" with no prefix.
-                    Select Case aloahModCode
+                    Select Case modCodeNum
                         Case AlohaInterface.ModCodeType.MOD_WITH
                             SubtractText = "  "
                         Case AlohaInterface.ModCodeType.MOD_NO
@@ -596,7 +596,7 @@ Partial Class clsAlohaCheck
 
     Public Function modInfoDescriptions(ByVal parentItemID As Integer, ByVal ModList As XmlNodeList) As String
         Dim xeltMod As XmlElement, currModItemDesc, currModItemName, currModCode As String, currModItemID As Int32
-        Dim aloahModCode As Int32
+        Dim modCodeNum As Int32
 
         Dim currModItemIDStr As String
         currModItemDesc = String.Empty
@@ -623,8 +623,8 @@ Partial Class clsAlohaCheck
 
             Try
                 currModCode = Trim(xeltMod.GetAttribute("MODCODE"))
-                aloahModCode = CInt(currModCode)
-                If aloahModCode = AlohaInterface.ModCodeType.MOD_WITH Then
+                modCodeNum = CInt(currModCode)
+                If modCodeNum = AlohaInterface.ModCodeType.MOD_WITH Then
                     Continue For
                 End If
             Catch
@@ -1158,9 +1158,9 @@ ErrorHandler:
         Dim xelModItem As XmlElement
         Dim modItemDesc As String
         Dim modCode As String
-        Dim aloahModCode As Integer
+        Dim modCodeNum As Integer
         Dim modItemID As String
-        Dim aloahItemID As Integer
+        Dim modItemNum As Integer
         displayTxt = ""
 
         Try
@@ -1235,8 +1235,8 @@ ErrorHandler:
                 ' are left off the slip.
                 Try
                     modCode = Trim(xelModItem.GetAttribute("MODCODE"))
-                    aloahModCode = CInt(modCode)
-                    If aloahModCode = AlohaInterface.ModCodeType.MOD_WITH Then
+                    modCodeNum = CInt(modCode)
+                    If modCodeNum = AlohaInterface.ModCodeType.MOD_WITH Then
                         Continue For
                     End If
                 Catch exc As Exception
@@ -1247,11 +1247,11 @@ ErrorHandler:
                 Try
                     modItemID = Trim(xelModItem.GetAttribute("ITEMID"))
 
-                    aloahItemID = CInt(modItemID)
+                    modItemNum = CInt(modItemID)
 
                     ' An unknown ITEMID does not throw here; the slip shows the "CAN'T FIND ITEM
                     ' ID" text instead.
-                    modItemDesc = LookupItemDescription(aloahItemID)
+                    modItemDesc = LookupItemDescription(modItemNum)
 
                 Catch exc As Exception
                     Continue For
@@ -1338,9 +1338,9 @@ ErrorHandler:
         Dim xelModItem As XmlElement
         Dim modItemDesc As String
         Dim modCode As String
-        Dim aloahModCode As Integer
+        Dim modCodeNum As Integer
         Dim modItemID As String
-        Dim aloahItemID As Integer
+        Dim modItemNum As Integer
 
         displayTxt = ""
 
@@ -1416,8 +1416,8 @@ ErrorHandler:
                 ' item IDs are left off.
                 Try
                     modCode = Trim(xelModItem.GetAttribute("MODCODE"))
-                    aloahModCode = CInt(modCode)
-                    If aloahModCode = AlohaInterface.ModCodeType.MOD_WITH Then
+                    modCodeNum = CInt(modCode)
+                    If modCodeNum = AlohaInterface.ModCodeType.MOD_WITH Then
                         Continue For
                     End If
                 Catch exc As Exception
@@ -1428,9 +1428,9 @@ ErrorHandler:
                 Try
                     modItemID = Trim(xelModItem.GetAttribute("ITEMID"))
 
-                    aloahItemID = CInt(modItemID)
+                    modItemNum = CInt(modItemID)
 
-                    modItemDesc = LookupItemDescription(aloahItemID)
+                    modItemDesc = LookupItemDescription(modItemNum)
 
                 Catch exc As Exception
                     Continue For
