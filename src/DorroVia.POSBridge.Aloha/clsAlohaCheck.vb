@@ -375,8 +375,8 @@ Partial Class clsAlohaCheck
         Dim errCode As Integer, currModItemDesc, alohaItemIDStr As String
         Dim alohaItemID As Int32, modCodeNum As Int32, currGroup As Integer, alohaPrice As Double
         Dim currModPrice, alohaModCode As String, ModMods As XmlNodeList
-        Dim alohaModName, modGroupID As String, ReplaceList As XmlNodeList
-        Dim CurrentModHalf, LastModHalf As String, msgCodeID As Integer
+        Dim alohaModName, modGroupID As String, KitchenMsgList As XmlNodeList
+        Dim CurrentModHalf, LastModHalf As String, halfModItemID As Integer
 
         modGroupID = String.Empty
         currModItemDesc = String.Empty
@@ -384,7 +384,7 @@ Partial Class clsAlohaCheck
         ' LastModHalf starts empty on every call, including recursive ones, so a nested list
         ' applies its own half mod item again.
         LastModHalf = ""
-        msgCodeID = 0
+        halfModItemID = 0
         processItemMods = True
         For modCtr As Integer = 0 To ModList.Count - 1
             If processItemMods = False Then Exit For
@@ -393,9 +393,9 @@ Partial Class clsAlohaCheck
             'We pull the kitchen msgs here because if we are a Pizza modifier
             'we will want to apply the half size directly to the parent item - not to the MOD item
             'because KITCHEN Msg can't do half messages
-            ReplaceList = xeltMod.SelectNodes("KITCHENMSG")
+            KitchenMsgList = xeltMod.SelectNodes("KITCHENMSG")
 
-            CurrentModHalf = whichHalf(ReplaceList)
+            CurrentModHalf = whichHalf(KitchenMsgList)
 
             ' In pizza mode the half mod item is applied only when the half differs from the
             ' previous modifier's, so a run of left-half toppings adds one left-half item. A
@@ -406,22 +406,22 @@ Partial Class clsAlohaCheck
                     'If not Apply the New Half Size
                     Select Case CurrentModHalf
                         Case conLeftHalfString
-                            msgCodeID = gloPizzaLeftHalfModItemID
+                            halfModItemID = gloPizzaLeftHalfModItemID
                         Case conRightHalfString
-                            msgCodeID = gloPizzaRightHalfModItemID
+                            halfModItemID = gloPizzaRightHalfModItemID
                     End Select
                     'Apply this for next mod - it will not change during mods 
                     Try
-                        reportDebug(4, "Applying Pizza Half MOD Item: " & msgCodeID & " For:" & CurrentModHalf)
+                        reportDebug(4, "Applying Pizza Half MOD Item: " & halfModItemID & " For:" & CurrentModHalf)
                         ' -999999999 is the price passed when none is supplied; the PRICE step
                         ' below uses the same value and labels it "POS Price".
-                        retAlohaEntryID = gloAlohaCmd.ModItem(gloInterfaceCredentials.COMTermID, parentEntryID, msgCodeID, "", -999999999, AlohaInterface.ModCodeType.MOD_WITH)
+                        retAlohaEntryID = gloAlohaCmd.ModItem(gloInterfaceCredentials.COMTermID, parentEntryID, halfModItemID, "", -999999999, AlohaInterface.ModCodeType.MOD_WITH)
                     Catch currErrExc As Exception
                         currRawErrNum = Err.Number
                         ItemErrors = ItemErrors + 1
                         errCode = getAlohaErrorNum(currRawErrNum)
-                        currModItemDesc = LookupItemDescription(msgCodeID)
-                        reportErr(8, "While applying Pizza Half MOD Item::" & getAlohaErrNumAndText(currRawErrNum) & ". MODIFIER " & msgCodeID & " [" & currModItemDesc & "]. PARENT ITEM " & parentItemID & " [" & parentItemDesc & "]")
+                        currModItemDesc = LookupItemDescription(halfModItemID)
+                        reportErr(8, "While applying Pizza Half MOD Item::" & getAlohaErrNumAndText(currRawErrNum) & ". MODIFIER " & halfModItemID & " [" & currModItemDesc & "]. PARENT ITEM " & parentItemID & " [" & parentItemDesc & "]")
                     End Try
                     LastModHalf = CurrentModHalf
                 End If
@@ -517,25 +517,25 @@ Partial Class clsAlohaCheck
                     Else
                         retAlohaEntryID = gloAlohaCmd.ModItem(gloInterfaceCredentials.COMTermID, parentEntryID, alohaItemID, alohaModName, alohaPrice, modCodeNum)
                     End If
-                    Dim SubtractText As String = ""
+                    Dim modCodePrefix As String = ""
                     ' Example: code 2 for "ONIONS" adds "%  NO ONIONS" to ModList, and code 1 adds
                     ' "%  ONIONS". A code not listed adds "%ONIONS" with no prefix.
                     Select Case modCodeNum
                         Case AlohaInterface.ModCodeType.MOD_WITH
-                            SubtractText = "  "
+                            modCodePrefix = "  "
                         Case AlohaInterface.ModCodeType.MOD_NO
-                            SubtractText = "  NO "
+                            modCodePrefix = "  NO "
                         Case AlohaInterface.ModCodeType.MOD_EXTRA
-                            SubtractText = "  EXTRA "
+                            modCodePrefix = "  EXTRA "
                         Case AlohaInterface.ModCodeType.MOD_SIDE
-                            SubtractText = "  SIDE "
+                            modCodePrefix = "  SIDE "
                         Case AlohaInterface.ModCodeType.MOD_LIGHT
-                            SubtractText = "  LIGHT "
+                            modCodePrefix = "  LIGHT "
                         Case AlohaInterface.ModCodeType.MOD_HEAVY
-                            SubtractText = "  HEAVY "
+                            modCodePrefix = "  HEAVY "
                     End Select
                     If addModToObj Then
-                        currItemObj.ModList = currItemObj.ModList & "%" & SubtractText & currModItemDesc    'BDG3323 Add modifier code to response
+                        currItemObj.ModList = currItemObj.ModList & "%" & modCodePrefix & currModItemDesc    'BDG3323 Add modifier code to response
                     End If
 
 
@@ -554,13 +554,13 @@ Partial Class clsAlohaCheck
                 End If
 
 
-                If ReplaceList.Count > 0 Then
+                If KitchenMsgList.Count > 0 Then
 
                     ' These kitchen messages are queued with Nothing as the response element,
                     ' because the loop below already copies them under this modifier's MODITEM.
-                    processKitchenMsgs(retAlohaEntryID, ReplaceList, Nothing)
+                    processKitchenMsgs(retAlohaEntryID, KitchenMsgList, Nothing)
 
-                    For Each xeltMsg In ReplaceList
+                    For Each xeltMsg In KitchenMsgList
                         ' xeltAddItemMod is Nothing on a retry or without an item element, and
                         ' then no KITCHENMSG copies are written.
                         If Not xeltAddItemMod Is Nothing Then
@@ -1890,7 +1890,7 @@ ErrorHandler:
         Dim orderNumber As String
         Dim attrValue As String = String.Empty
         Dim checkBalance As Double
-        Dim numOldPays As Double
+        Dim balanceAfterPayments As Double
         Dim checkSubTotal, checkTax, checkTotal As Double
         Dim retry As Integer
 
@@ -1919,7 +1919,7 @@ ErrorHandler:
         Dim xeltImportedContact As XmlElement
 
         checkBalance = 0
-        numOldPays = 0
+        balanceAfterPayments = 0
 
         ' These globals are reset for each check, so contact, delivery and item data from the
         ' previous request do not carry over.
@@ -2095,14 +2095,14 @@ ErrorHandler:
         readyTimeNote = ""
         readyTimeNote = checkRequest.GetAttribute("READYTIME")
 
-        Dim addContactSucceeded As Boolean = False
+        Dim addCheckSucceeded As Boolean = False
         Dim addDeliverySucceeded As Boolean = False
-        addContactSucceeded = True
+        addCheckSucceeded = True
         addDeliverySucceeded = True 'This is never changed to false 
 
-        ' addContactSucceeded is the overall status from here on. Delivery, member info, items and
+        ' addCheckSucceeded is the overall status from here on. Delivery, member info, items and
         ' payments all overwrite it, and each later block runs only while it is True.
-        If addContactSucceeded AndAlso addDeliverySucceeded Then
+        If addCheckSucceeded AndAlso addDeliverySucceeded Then
             On Error GoTo LoginErrorHandler
             ' An empty password still logs in, passing "" instead of skipping the login.
             If Len(gloInterfaceCredentials.AlohaLogin.COMEmployeeLoginPassword) > 0 Then
@@ -2282,7 +2282,7 @@ ErrorHandler:
             If Not xdoc Is Nothing Then xeltCustomChitCheck.SetAttribute("INTCHECKID", currCheckIDStr)
         End If
 
-        If addContactSucceeded And addDeliverySucceeded Then
+        If addCheckSucceeded And addDeliverySucceeded Then
             errLine = 2
 
             ' Price-only requests never add the contact. With gloAddContactLast the contact is
@@ -2291,7 +2291,7 @@ ErrorHandler:
                 ContactList = checkRequest.GetElementsByTagName("CONTACT")
                 If ContactList.Count > 0 Then
 
-                    addContactSucceeded = readContactElem(ContactList(0))
+                    addCheckSucceeded = readContactElem(ContactList(0))
 
                     If Not String.IsNullOrEmpty(gloContactFirstName) Then
                         gloAlohaCmd.SetObjectAttribute(INTERNAL_CHECKS, intCheckID, "FNAME", gloContactFirstName)
@@ -2315,55 +2315,55 @@ ErrorHandler:
             End If
         End If
 
-        If addContactSucceeded And addDeliverySucceeded Then
+        If addCheckSucceeded And addDeliverySucceeded Then
             errLine = 3
 
             DeliveryList = checkRequest.GetElementsByTagName("DELIVERY")
             If DeliveryList.Count > 0 Then
-                ' Delivery results are stored in addContactSucceeded; addDeliverySucceeded stays
+                ' Delivery results are stored in addCheckSucceeded; addDeliverySucceeded stays
                 ' True throughout.
-                addContactSucceeded = readDeliveryElem(DeliveryList(0))
+                addCheckSucceeded = readDeliveryElem(DeliveryList(0))
 
                 If Not gloInterfaceCredentials.PriceOnly And gloHasDeliveryElem Then
                     If gloAddDelDataToCheck Then
-                        addContactSucceeded = addDeliveryDataToCheck(intCheckID)
+                        addCheckSucceeded = addDeliveryDataToCheck(intCheckID)
                     End If
                 End If
             End If
         End If
-        If addContactSucceeded And addDeliverySucceeded Then
+        If addCheckSucceeded And addDeliverySucceeded Then
             errLine = 4
             MemberInfoList = checkRequest.GetElementsByTagName("MEMBERINFO")
 
             If MemberInfoList.Count > 0 Then
-                addContactSucceeded = readMemberInfoElem(MemberInfoList(0))
+                addCheckSucceeded = readMemberInfoElem(MemberInfoList(0))
             End If
         End If
-        If addContactSucceeded And addDeliverySucceeded Then
+        If addCheckSucceeded And addDeliverySucceeded Then
             errLine = 5
             itemRequestsList = checkRequest.GetElementsByTagName("ITEMREQUESTS")
 
             If itemRequestsList.Count > 0 Then
-                addContactSucceeded = processItemRequests(itemRequestsList(0), xeltCustomChitItemRequests)
+                addCheckSucceeded = processItemRequests(itemRequestsList(0), xeltCustomChitItemRequests)
 
                 ' A failed item pass still counts as success when the check subtotal is above
                 ' zero, so a check with at least some priced items goes on to ordering and
                 ' payment.
-                If addContactSucceeded = False Then
+                If addCheckSucceeded = False Then
                     gloAlohaCmd.GetCheckTotal(intCheckID, checkSubTotal, checkTax)
                     If checkSubTotal > 0 Then
-                        addContactSucceeded = True
+                        addCheckSucceeded = True
                     End If
                 End If
             End If
         End If
 
         ' In FOH mode OrderItems is skipped, and ResetTerminal runs at the end instead.
-        If addContactSucceeded And Not FOHMode Then
+        If addCheckSucceeded And Not FOHMode Then
             If Not gloInterfaceCredentials.PriceOnly _
             AndAlso Not itemRequestsList Is Nothing _
             AndAlso itemRequestsList.Count > 0 Then
-                ' An OrderItems error sets addContactSucceeded to False and resumes. Totals,
+                ' An OrderItems error sets addCheckSucceeded to False and resumes. Totals,
                 ' payments and printing are then skipped and the result is False, though the items
                 ' stay on the check.
                 On Error GoTo OrderItemsErrorHandler
@@ -2371,12 +2371,12 @@ ErrorHandler:
                 On Error GoTo ErrorHandler
             End If
         End If
-        If addContactSucceeded And addDeliverySucceeded Then
+        If addCheckSucceeded And addDeliverySucceeded Then
             errLine = 6
             If Not gloInterfaceCredentials.PriceOnly And gloAddContactLast Then
                 ContactList = checkRequest.GetElementsByTagName("CONTACT")
                 If ContactList.Count > 0 Then
-                    addContactSucceeded = readContactElem(ContactList(0))
+                    addCheckSucceeded = readContactElem(ContactList(0))
 
                     If Not xdoc Is Nothing Then
                         xeltImportedContact = xeltCustomChitCheck.OwnerDocument.ImportNode(ContactList(0), True)
@@ -2393,7 +2393,7 @@ ErrorHandler:
         End If
 
 
-        If addContactSucceeded And addDeliverySucceeded Then
+        If addCheckSucceeded And addDeliverySucceeded Then
             errLine = 7
             If gloEFreqEnabled AndAlso Len(gloContactLoyalty) > 0 Then
                 ProcessEFreqRequest()
@@ -2403,12 +2403,12 @@ ErrorHandler:
         errLine = 8
         ' Totals are read before payments, so they show the full check amount, not what remains
         ' after tenders.
-        If addContactSucceeded Then
+        If addCheckSucceeded Then
             checkBalance = gloAlohaCmd.GetCheckBalance(gloInterfaceCredentials.COMTermID, intCheckID)
         End If
 
         errLine = 9
-        If addContactSucceeded Then
+        If addCheckSucceeded Then
             Call gloAlohaCmd.GetCheckTotal(intCheckID, checkSubTotal, checkTax)
             checkTotal = checkSubTotal + checkTax
             ' Formatted to two decimals with the current culture, so the decimal separator follows
@@ -2423,7 +2423,7 @@ ErrorHandler:
             checkResponseElement.SetAttribute("PRICEONLY", "Y")
         End If
         paymentMsg = String.Empty
-        If addContactSucceeded And addDeliverySucceeded Then
+        If addCheckSucceeded And addDeliverySucceeded Then
 
 
             If Not gloInterfaceCredentials.PriceOnly Then
@@ -2431,16 +2431,16 @@ ErrorHandler:
                 errLine = 10
                 PaymentRequestList = checkRequest.GetElementsByTagName("PAYMENTREQUESTS")
                 If PaymentRequestList.Count > 0 Then
-                    addContactSucceeded = processPaymentRequests(PaymentRequestList(0), paymentMsg)
+                    addCheckSucceeded = processPaymentRequests(PaymentRequestList(0), paymentMsg)
 
                     ' The check is closed when the balance after payments is 0 or less, and left
                     ' open otherwise.
-                    numOldPays = gloAlohaCmd.GetCheckBalance(gloInterfaceCredentials.COMTermID, intCheckID)
+                    balanceAfterPayments = gloAlohaCmd.GetCheckBalance(gloInterfaceCredentials.COMTermID, intCheckID)
 
                     errLine = 11
 
                     ' Close check if fully paid
-                    If numOldPays > 0 Then
+                    If balanceAfterPayments > 0 Then
 
                     Else ' check is fully paid - so close - no more adding items.
                         gloAlohaCmd.CloseCheck(gloInterfaceCredentials.COMTermID, intCheckID)
@@ -2449,7 +2449,7 @@ ErrorHandler:
             End If
 
         End If
-        If addContactSucceeded And addDeliverySucceeded Then
+        If addCheckSucceeded And addDeliverySucceeded Then
 
 
             errLine = 12
@@ -2460,7 +2460,7 @@ ErrorHandler:
                 End If
             End If
         End If
-        If addContactSucceeded And addDeliverySucceeded Then
+        If addCheckSucceeded And addDeliverySucceeded Then
             errLine = 13
             Select Case UCase(gloCustomChit)
                 Case "SYRERIO1"
@@ -2470,7 +2470,7 @@ ErrorHandler:
         End If
 
         errLine = 14
-        If addContactSucceeded And Not gloInterfaceCredentials.PriceOnly Then
+        If addCheckSucceeded And Not gloInterfaceCredentials.PriceOnly Then
             If gloPrintCheck Then
                 Call gloAlohaCmd.PrintCheck(gloInterfaceCredentials.COMTermID, intCheckID)
             End If
@@ -2478,7 +2478,7 @@ ErrorHandler:
 
         errLine = 15
         ' Price-only checks are voided entry by entry and closed after the totals have been read.
-        If addContactSucceeded And gloInterfaceCredentials.PriceOnly Then
+        If addCheckSucceeded And gloInterfaceCredentials.PriceOnly Then
             voidCheck(intCheckID)
         End If
 
@@ -2511,7 +2511,7 @@ ErrorHandler:
         End If
 
 
-        Return (addContactSucceeded)
+        Return (addCheckSucceeded)
 
 ExtCheckIDErrorHandler:
         currRawErrNum = Err.Number
@@ -2616,7 +2616,7 @@ LogoutErrorHandler:
 OrderItemsErrorHandler:
         GenErrors = GenErrors + 1
         currRawErrNum = Err.Number
-        addContactSucceeded = False
+        addCheckSucceeded = False
         reportErr(9, "clsAlohaCheck.AddCheckToQS() - ORDER ITEMS :" & getAlohaErrNumAndText(currRawErrNum) & ". ORDER ON ALOHA POS BUT NOT SENT TO KITCHEN.")
         ' Resume Next lands on the statement right after OrderItems.
         Resume Next
@@ -2649,7 +2649,7 @@ ErrorHandler:
 #End Region
     Private Function getLockFileName(ByRef posCheckID As String) As String
         Dim numericPosCheckID, numericLeadInt, numericTrailingInt As Integer
-        Dim hexLeadInt, hexTrailTableIDStr As String
+        Dim hexLeadInt, hexTrailingStr As String
 
         numericPosCheckID = Helpers.CIntSafe(posCheckID, m_report, "clsAlohaCheck.getLockFileName")
         Dim leadZeroFill As Integer
@@ -2678,14 +2678,14 @@ ErrorHandler:
         ' zeros appended above.
         numericTrailingInt = numericPosCheckID Mod numericLeadInt 'shorten ID
         numericLeadInt = numericLeadInt * 10
-        hexTrailTableIDStr = Hex(numericTrailingInt)
+        hexTrailingStr = Hex(numericTrailingInt)
 
         ' As many characters as the hex trailing part has are cut from the end of the padded lead,
         ' so the name keeps its padded length: "00200000" loses one character and gains "F".
-        leadZeroFill = Len(hexTrailTableIDStr)
+        leadZeroFill = Len(hexTrailingStr)
 
         'Return left of leadint section (LEN 9 - leadZeroFill) followed by the hex trailing part
-        Return (hexLeadInt.Substring(0, Len(hexLeadInt) - leadZeroFill) & hexTrailTableIDStr & ".OLK")
+        Return (hexLeadInt.Substring(0, Len(hexLeadInt) - leadZeroFill) & hexTrailingStr & ".OLK")
     End Function
     ''' <summary>
     ''' Deletes the top-level files of customChitDirectory created more than maxAgeDays ago; a file
