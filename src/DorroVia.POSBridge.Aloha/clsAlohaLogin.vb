@@ -44,20 +44,20 @@ Friend Class clsAlohaLogin
     Public ReadOnly Property ClockedIn() As Boolean
         Get
             Dim objEmp As IberLib53.IberObject
-            Dim B As IberLib53.IberEnum
+            Dim empEnum As IberLib53.IberEnum
             ClockedIn = False
             If alohaDepot Is Nothing Then
                 Exit Property
             End If
             On Error Resume Next
-            B = alohaDepot.FindObjectFromId(INTERNAL_EMPLOYEES, intCOMEmployeeID)
-            If B Is Nothing Then Exit Property
-            objEmp = B.First
+            empEnum = alohaDepot.FindObjectFromId(INTERNAL_EMPLOYEES, intCOMEmployeeID)
+            If empEnum Is Nothing Then Exit Property
+            objEmp = empEnum.First
             If objEmp Is Nothing Then Exit Property
             ' GetBoolVal returns a number; any nonzero value counts as clocked in.
             ClockedIn = (objEmp.GetBoolVal("CLOCKED_IN") <> 0)
             objEmp = Nothing
-            B = Nothing
+            empEnum = Nothing
             Err.Clear()
         End Get
     End Property

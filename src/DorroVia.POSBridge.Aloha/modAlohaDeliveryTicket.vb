@@ -673,9 +673,9 @@ errhandler:
         '=================================================================================
         'Purpose: Based on the Promo ID, find the back office Promo Name.
         '=================================================================================
-        Dim thisPayID As Integer
-        Dim pmtEnum As IberEnum
-        Dim foundPayobj As IberObject = Nothing
+        Dim thisPromoID As Integer
+        Dim promoEnum As IberEnum
+        Dim foundPromoObj As IberObject = Nothing
         Dim Isvalid As Boolean = True
 
         getPromoName = ""
@@ -683,9 +683,9 @@ errhandler:
         ' resumes at the next statement. That is how the end of the enumeration is detected,
         ' and why First is guarded by Isvalid.
         On Error GoTo lastObj
-        pmtEnum = alohaDepot.GetEnum(AlohaObjectTypes.Promotion)
+        promoEnum = alohaDepot.GetEnum(AlohaObjectTypes.Promotion)
         If Isvalid = True Then
-            foundPayobj = pmtEnum.First
+            foundPromoObj = promoEnum.First
         End If
 
         Do While Isvalid = True
@@ -693,16 +693,16 @@ errhandler:
             ' reported rather than taken as the end of the list. The handler is switched back
             ' before Next.
             On Error GoTo errhandler
-            thisPayID = foundPayobj.GetLongVal("ID")
-            If thisPayID = promoID Then
-                getPromoName = foundPayobj.GetStringVal("NAME")
+            thisPromoID = foundPromoObj.GetLongVal("ID")
+            If thisPromoID = promoID Then
+                getPromoName = foundPromoObj.GetStringVal("NAME")
                 Exit Do
             End If
             On Error GoTo lastObj
-            foundPayobj = pmtEnum.Next
+            foundPromoObj = promoEnum.Next
         Loop
-        pmtEnum = Nothing
-        foundPayobj = Nothing
+        promoEnum = Nothing
+        foundPromoObj = Nothing
         Exit Function
 lastObj:
         Isvalid = False
@@ -775,8 +775,8 @@ errhandler:
         Dim thisCode As Integer
         Dim compEnum As IberEnum
         Dim foundcompobj As IberObject = Nothing
-        Dim pmtEnum As IberEnum
-        Dim foundpmtobj As IberObject = Nothing
+        Dim promoEnum As IberEnum
+        Dim foundPromoObj As IberObject = Nothing
         Dim Isvalid As Boolean
 
         sysElem = gloCurrDoc.CreateElement("PRINTSTYLE")
@@ -831,16 +831,16 @@ errhandler:
         ' the reset, the promotion enumeration would be skipped entirely.
         Isvalid = True
         On Error GoTo lastprom
-        pmtEnum = gloCurrCheckObject.GetEnum(AlohaObjectTypes.CheckPromo)
+        promoEnum = gloCurrCheckObject.GetEnum(AlohaObjectTypes.CheckPromo)
         If Isvalid = True Then
-            foundpmtobj = pmtEnum.First
+            foundPromoObj = promoEnum.First
         End If
         Do While Isvalid = True
             ' The handler is set at the top of each pass, so a read error is reported while
             ' only an error from Next ends the list.
             On Error GoTo errHandler
-            thisAmt = foundpmtobj.GetDoubleVal("AMOUNT")
-            thisCode = foundpmtobj.GetLongVal("PROMOTION_ID")
+            thisAmt = foundPromoObj.GetDoubleVal("AMOUNT")
+            thisCode = foundPromoObj.GetLongVal("PROMOTION_ID")
             thisName = getPromoName(thisCode)
 
             lineElem = gloCurrDoc.CreateElement("PRINTLEFTRIGHT")
@@ -855,10 +855,10 @@ errhandler:
 
             cmdElem.AppendChild(lineElem)
             On Error GoTo lastprom
-            foundpmtobj = pmtEnum.Next
+            foundPromoObj = promoEnum.Next
         Loop
-        pmtEnum = Nothing
-        foundpmtobj = Nothing
+        promoEnum = Nothing
+        foundPromoObj = Nothing
 
         Exit Function
 lastprom:
@@ -1009,7 +1009,7 @@ errhandler:
         '================================================================================================
         'Purpose: Retrieve the current check object.
         '================================================================================================
-        Dim step_Renamed As Integer = 1
+        Dim stepNum As Integer = 1
 
         On Error GoTo errhandler
         Dim outchkEnum As IberEnum
@@ -1025,15 +1025,15 @@ errhandler:
         ' of the first check section in the depot, not from the check itself.
         outchkEnum = alohaDepot.FindObjectFromId(AlohaObjectTypes.CurrentCheck, thisCheckID)
         outchkObject = outchkEnum.First()
-        step_Renamed = 2
+        stepNum = 2
 
         checkSectionEnum = alohaDepot.GetEnum(AlohaObjectTypes.ChkSctn)
         checkSectionObject = checkSectionEnum.First()
 
-        step_Renamed = 4
+        stepNum = 4
         thisCatEnum = checkSectionObject.GetEnum(AlohaObjectTypes.CheckCtgy)
         thisCatObject = thisCatEnum.First()
-        step_Renamed = 5
+        stepNum = 5
         ' These globals are overwritten on every call, before the ID test below; a mismatch puts
         ' the requested ID back, so the footer's totals stay those of the requested check.
         gloCheckID = outchkObject.GetLongVal("ID")
@@ -1042,7 +1042,7 @@ errhandler:
         ' negative ID accepts whatever check the lookup returned first.
         If thisCheckID > 0 Then
             If gloCheckID = thisCheckID Then
-                step_Renamed = 6
+                stepNum = 6
                 getCurrentCheckObj = outchkObject
             Else
                 gloCheckID = thisCheckID
@@ -1063,7 +1063,7 @@ errhandler:
         Exit Function
 
 errhandler:
-        reportErr(9, "Aloha Order Bridge: getCurrentCheckObj(): STEP:" & step_Renamed.ToString & "; " & Err.Description)
+        reportErr(9, "Aloha Order Bridge: getCurrentCheckObj(): STEP:" & stepNum.ToString & "; " & Err.Description)
     End Function
 
     ''' <summary>

@@ -71,17 +71,17 @@ Module modBridgeFuncs
     Public Function initIberFuncsInterface(feedback As DorroVia.Common.InfrastructureServices.Log4Net.IReport) As Boolean
         ' Records the step reached: 1 means IberFuncs could not be created, 2 means IberPrinter or
         ' IberDepot failed.
-        Dim loopCountOne = 1
+        Dim initStep = 1
         gloAlohaCmdNew = Nothing 'Legacy, set to nothing to let garbage collection clean it up 8/14/07
         feedback.ReportDebug(35, "INITIALIZING ALOHA INTERFACE.", False)
         Try
             gloAlohaCmd = CreateObject("AlohaFOH.IberFuncs")
-            loopCountOne = 2
+            initStep = 2
             gloAlohaPrintCmd = CreateObject("AlohaFOH.IberPrinter")
             alohaDepot = CreateObject("AlohaFOH.IberDepot")
         Catch ex As Exception
             ' Objects created before the failing step stay assigned.
-            feedback.ReportErr("FATAL ERROR - Cannot Initialize Aloha COM Interface:" & Err.Description & "#" & Err.Number.ToString & "; STEP:" & loopCountOne.ToString & " IS ALOHA TERMINAL RUNNING?", False)
+            feedback.ReportErr("FATAL ERROR - Cannot Initialize Aloha COM Interface:" & Err.Description & "#" & Err.Number.ToString & "; STEP:" & initStep.ToString & " IS ALOHA TERMINAL RUNNING?", False)
             Return False
         End Try
         feedback.ReportDebug(35, "ALOHA INTERFACE INIT COMPLETED.", False)
