@@ -15,7 +15,7 @@ Class LoginCredentials
     Private intTableNum As Integer
     Private intQueueID As Integer
     Private intOrderMode As Integer
-    Private intPriceOnly As Boolean
+    Private blnPriceOnly As Boolean
     Private intVoidReasonID As Integer
     Private intCOMEmployeeID As Integer
     Private intCOMEmployeeJobCode As Integer
@@ -23,8 +23,8 @@ Class LoginCredentials
     ''' ClockedIn and LoggedIn are separate flags, and nothing here keeps them consistent with
     ''' each other or with COMEmployeeID.
     ''' </summary>
-    Private intClockedIn As Boolean
-    Private intLoggedIn As Boolean
+    Private blnClockedIn As Boolean
+    Private blnLoggedIn As Boolean
 
     ''' <summary>
     ''' Returns Nothing until a login object has been assigned.
@@ -67,19 +67,19 @@ Class LoginCredentials
 
     Public Property ClockedIn As Boolean
         Get
-            Return intClockedIn
+            Return blnClockedIn
         End Get
         Set(value As Boolean)
-            intClockedIn = value
+            blnClockedIn = value
         End Set
     End Property
 
     Public Property LoggedIn As Boolean
         Get
-            Return intLoggedIn
+            Return blnLoggedIn
         End Get
         Set(value As Boolean)
-            intLoggedIn = value
+            blnLoggedIn = value
         End Set
     End Property
 
@@ -124,10 +124,10 @@ Class LoginCredentials
 
     Public Property PriceOnly As Boolean
         Get
-            Return intPriceOnly
+            Return blnPriceOnly
         End Get
         Set(value As Boolean)
-            intPriceOnly = value
+            blnPriceOnly = value
         End Set
     End Property
 

@@ -10,10 +10,7 @@ Friend Class clsAlohaIntCreds
     Private intTableNum As Integer
     Private intQueueID As Integer
     Private intOrderMode As Integer
-    ''' <summary>
-    ''' Stored as Boolean.
-    ''' </summary>
-    Private intPriceOnly As Boolean
+    Private blnPriceOnly As Boolean
     Private intVoidReasonID As Integer
 
     Public Property AlohaLogin() As clsAlohaLogin
@@ -78,10 +75,10 @@ Friend Class clsAlohaIntCreds
 
     Public Property PriceOnly() As Boolean
         Get
-            PriceOnly = intPriceOnly
+            PriceOnly = blnPriceOnly
         End Get
         Set(ByVal Value As Boolean)
-            intPriceOnly = Value
+            blnPriceOnly = Value
         End Set
 
     End Property
