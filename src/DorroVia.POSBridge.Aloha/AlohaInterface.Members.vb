@@ -680,8 +680,7 @@ Partial Public Class AlohaInterface : Implements IDisposable
     ''' modified.
     ''' </summary>
     Private Function getAlohaErrorNum(ByRef rawNum As Integer) As Short
-        Dim errNum As Short = CShort(rawNum And 4095)
-        Return errNum
+        Return CShort(rawNum And 4095)
     End Function
 
     ''' <summary>
@@ -1959,9 +1958,7 @@ NoMoreRows:
             Resume Next
 
 ReportError:
-            Dim errLevel As Integer = 9
-            Dim errMsg As String = "Aloha Order Bridge:GetOrderModeDescription:" & Err.Description
-            modBridgeFuncs.reportErr(errLevel, errMsg)
+            modBridgeFuncs.reportErr(9, "Aloha Order Bridge:GetOrderModeDescription:" & Err.Description)
         End Function
 
     End Class

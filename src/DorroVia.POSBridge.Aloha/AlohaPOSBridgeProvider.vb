@@ -683,9 +683,7 @@ LoadXMLError:
                 ' From here on any error, from ResetTerminal or the reset after it, jumps to
                 ' loginError and the method returns False.
                 On Error GoTo loginError
-                Dim termid As Integer
-                termid = gloInterfaceCredentials.COMTermID
-                gloAlohaCmd.ResetTerminal(termid)
+                gloAlohaCmd.ResetTerminal(gloInterfaceCredentials.COMTermID)
             Else
                 ' No On Error handler is active in this branch, so a missing DEBOUT file or a bad
                 ' extension raises an exception that IsTerminalReady reports before returning

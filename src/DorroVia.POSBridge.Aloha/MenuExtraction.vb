@@ -19,7 +19,6 @@ Module MenuExtraction
     ''' <param name="feedback">Error Reporting object</param>
     ''' <returns>True on success </returns>
     Public Function getXMLMenu(targetFile As String, menuFilter As String, subscriberId As Integer, licenseeSiteId As String, feedback As IReport) As Boolean
-        Dim retval As Boolean
         ' Any runtime error from here on jumps to errexit, which logs Err.Description and
         ' returns False.
         On Error GoTo errexit
@@ -37,10 +36,9 @@ Module MenuExtraction
         ' WaitForProcess. True only means the tool started and the wait returned, because the
         ' tool's own result is not read here.
         CommonHelpers.WaitForProcess(Shell(capCmd, AppWinStyle.MinimizedFocus, False))
-        retval = True
 
         ' This return keeps the success path from falling into the error handler below.
-        Return retval
+        Return True
 
 errexit:
         feedback.ReportErr("getXMLMenu:" & Err.Description, False)

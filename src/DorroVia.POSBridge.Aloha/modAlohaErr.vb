@@ -149,9 +149,7 @@ Module modAlohaErr
     ''' Invalid item". An unknown code leaves nothing after the colon.
     ''' </summary>
     Public Function getAlohaErrNumAndText(ByRef rawNum As Integer) As String
-        Dim customErr As String
-        customErr = " ERROR #" & getAlohaErrorNum(rawNum) & ": " & getAlohaErrorText(rawNum)
-        getAlohaErrNumAndText = customErr
+        getAlohaErrNumAndText = " ERROR #" & getAlohaErrorNum(rawNum) & ": " & getAlohaErrorText(rawNum)
     End Function
 
 End Module
