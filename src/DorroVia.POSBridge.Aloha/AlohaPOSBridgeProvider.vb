@@ -3,7 +3,7 @@ Imports System.Web
 Imports System.Xml
 Imports System.IO
 
-Imports DorroVia.POSLink.POSBridge
+Imports DorroVia.POSBridge
 Imports DorroVia.Common.InfrastructureServices.Log4Net
 Imports DorroVia.POSLink.SecureConfiguration
 

@@ -1,5 +1,4 @@
 Imports DorroVia.Common.InfrastructureServices.Log4Net
-Imports DorroVia.POSBridge.Common.Menu
 Imports System.Web
 Imports System.Security.Cryptography
 Imports DorroVia.POSLink.SecureConfiguration

@@ -3,7 +3,7 @@ Imports System.Xml
 Imports System.Linq
 Imports System.IO
 Imports log4net
-Imports DorroVia.POSLink.POSBridge
+Imports DorroVia.POSBridge
 Imports DorroVia.POSLink.SecureConfiguration
 
 Module modAlohaDeliveryTicket
