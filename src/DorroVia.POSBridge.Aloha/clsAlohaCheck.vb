@@ -10,7 +10,7 @@ Partial Class clsAlohaCheck
     Private m_report As DorroVia.Common.InfrastructureServices.Log4Net.IReport
     Private intCheckID As Integer
     Private intTableID As Integer
-    Private intExtSysCheckID As String
+    Private strExtSysCheckID As String
     Private checkResponseElement As XmlElement
     Private checkErrorsElement, checkLogsElement, checkDebugsElement As XmlElement
     Private pricingResponseElement As XmlElement
@@ -102,10 +102,10 @@ Partial Class clsAlohaCheck
     End Property
     Public Property extSysCheckID() As String
         Get
-            extSysCheckID = intExtSysCheckID
+            extSysCheckID = strExtSysCheckID
         End Get
         Set(ByVal Value As String)
-            intExtSysCheckID = Value
+            strExtSysCheckID = Value
         End Set
     End Property
 
@@ -1511,8 +1511,8 @@ ErrorHandler:
     Public Function processAddTenders(ByVal addList As XmlNodeList, ByRef paymentMsg As String) As Boolean
 
 
-        Dim xelAddItem As XmlElement
-        Dim returnCode, tenderID, payStatus, timeOutCounter As Integer
+        Dim xelAddTender As XmlElement
+        Dim paymentID, tenderID, payStatus, timeOutCounter As Integer
         Dim cardID As String
         Dim tenderIDStr As String
         Dim amtStr As String
@@ -1533,19 +1533,19 @@ ErrorHandler:
         processAddTenders = True
 
         For i As Integer = 0 To addList.Count - 1
-            xelAddItem = addList.ItemOf(i)
+            xelAddTender = addList.ItemOf(i)
             ' Each tender gets the whole approval timeout.
             timeOutCounter = 0
 
             tenderIDStr = ""
             On Error Resume Next
-            tenderIDStr = xelAddItem.GetAttribute("TENDERID")
+            tenderIDStr = xelAddTender.GetAttribute("TENDERID")
             On Error GoTo ErrorHandler
             ' A TENDERID that is empty or not an integer goes to ErrorHandler.
             tenderID = CInt(tenderIDStr)
             amtStr = ""
             On Error Resume Next
-            amtStr = xelAddItem.GetAttribute("AMOUNT")
+            amtStr = xelAddTender.GetAttribute("AMOUNT")
             ' Without AMOUNT the tender covers subtotal plus tax of the check. Example: 18.50 +
             ' 1.48 pays 19.98.
             If Len(amtStr) > 0 Then
@@ -1560,7 +1560,7 @@ ErrorHandler:
                 amt = checkSubtotal + checkTaxes
             End If
 
-            strTipAmt = xelAddItem.GetAttribute("TIP")
+            strTipAmt = xelAddTender.GetAttribute("TIP")
             ' A missing or non-numeric TIP sends 0.
             If IsNumeric(strTipAmt) Then
                 tipAmt = CDbl(strTipAmt)
@@ -1570,19 +1570,19 @@ ErrorHandler:
 
             ' When ENC_CARDDATA is present, CARDID is not read and cardID keeps its earlier value,
             ' which is empty for the first tender. secCode and invoice are always sent empty.
-            If xelAddItem.HasAttribute("ENC_CARDDATA") Then
+            If xelAddTender.HasAttribute("ENC_CARDDATA") Then
             Else
-                cardID = xelAddItem.GetAttribute("CARDID")
+                cardID = xelAddTender.GetAttribute("CARDID")
             End If
-            expDate = xelAddItem.GetAttribute("EXPDATE")
+            expDate = xelAddTender.GetAttribute("EXPDATE")
             On Error GoTo ApplyCardErrorHandler
-            returnCode = gloAlohaCmd.ApplyPayment(gloInterfaceCredentials.COMTermID, intCheckID, tenderID, amt, tipAmt, cardID, expDate, secCode, invoice)
+            paymentID = gloAlohaCmd.ApplyPayment(gloInterfaceCredentials.COMTermID, intCheckID, tenderID, amt, tipAmt, cardID, expDate, secCode, invoice)
 
             ' Waits one second before the first status poll.
             Sleep(1000)
             processTender = False
             While processTender = False
-                payStatus = gloAlohaCmd.GetPaymentStatus(gloInterfaceCredentials.COMTermID, returnCode)
+                payStatus = gloAlohaCmd.GetPaymentStatus(gloInterfaceCredentials.COMTermID, paymentID)
                 ' Each handled status leaves the status loop, and the next ADDTENDER is applied.
                 Select Case payStatus
                     Case 1
@@ -1649,7 +1649,7 @@ ApplyCardErrorHandler:
     ''' counted in TenderErrors, and the first failure logs out and ends the list.
     ''' </summary>
     Public Function processAddComps(ByRef addList As XmlNodeList) As Boolean
-        Dim xelAddItem As XmlElement
+        Dim xelAddComp As XmlElement
         Dim compID As Integer
         Dim compIDStr As String
         Dim amtStr As String
@@ -1658,17 +1658,17 @@ ApplyCardErrorHandler:
         processAddComps = True
 
         For i As Integer = 0 To addList.Count - 1
-            xelAddItem = addList.ItemOf(i)
+            xelAddComp = addList.ItemOf(i)
 
             compIDStr = ""
             On Error Resume Next
-            compIDStr = xelAddItem.GetAttribute("COMPID")
+            compIDStr = xelAddComp.GetAttribute("COMPID")
             On Error GoTo ErrorHandler
             compID = CInt(compIDStr)
 
             amtStr = ""
             On Error Resume Next
-            amtStr = xelAddItem.GetAttribute(TAG_COMPAMT())
+            amtStr = xelAddComp.GetAttribute(TAG_COMPAMT())
             If Len(amtStr) > 0 Then
                 reportDebug(4, "13Found COMP Amount:" & amtStr)
                 On Error GoTo AmtErrorHandler
@@ -2042,7 +2042,7 @@ ErrorHandler:
             orderNumber = ""
         End If
         checkResponseElement.SetAttribute("EXTCHECKID", orderNumber)
-        intExtSysCheckID = orderNumber
+        strExtSysCheckID = orderNumber
         currOrderIDStr = checkRequest.GetAttribute("ORDERID")
         currOrderID = currOrderIDStr
         gloOnlineOrderID = currOrderIDStr
