@@ -54,13 +54,13 @@ Module modAlohaDeliveryTicket
         Dim PrtDocBase As XmlDocument
         Dim xfooter As XmlDocument
         Dim configFilePath As String
-        Dim element As XmlElement
+        Dim commandsElem As XmlElement
         Dim nodeElem As XmlElement
-        Dim cmdElem As XmlElement
+        Dim printRootElem As XmlElement
         Dim doctypeElem As XmlElement
         Dim printerElem As XmlElement
         Dim headerElem As XmlElement
-        Dim docArray() As String
+        Dim printerArray() As String
         Dim prtDestination As Integer
         Dim ii As Integer
         Dim errStep As Integer
@@ -77,24 +77,24 @@ Module modAlohaDeliveryTicket
             'Construct the destination document.
             gloCurrDoc = New XmlDocument
             ' PRINT holds COMMANDS, DOCTYPE and PRINTER. Every ticket line built below goes
-            ' into COMMANDS through element.
-            cmdElem = gloCurrDoc.CreateElement("PRINT")
-            gloCurrDoc.AppendChild(cmdElem)
-            element = gloCurrDoc.CreateElement("COMMANDS")
-            cmdElem.AppendChild(element)
+            ' into COMMANDS through commandsElem.
+            printRootElem = gloCurrDoc.CreateElement("PRINT")
+            gloCurrDoc.AppendChild(printRootElem)
+            commandsElem = gloCurrDoc.CreateElement("COMMANDS")
+            printRootElem.AppendChild(commandsElem)
             doctypeElem = gloCurrDoc.CreateElement("DOCTYPE")
             ' The ticket is sent with the kitchen document type.
             doctypeElem.InnerText = AlohaPrinterTypes.Kitchen
-            cmdElem.AppendChild(doctypeElem)
+            printRootElem.AppendChild(doctypeElem)
             printerElem = gloCurrDoc.CreateElement("PRINTER")
-            cmdElem.AppendChild(printerElem)
+            printRootElem.AppendChild(printerElem)
 
             headerElem = gloCurrDoc.CreateElement("SETCODEPAGE")
-            element.AppendChild(headerElem)
+            commandsElem.AppendChild(headerElem)
             headerElem = gloCurrDoc.CreateElement("STOPJOURNAL")
-            element.AppendChild(headerElem)
+            commandsElem.AppendChild(headerElem)
             headerElem = gloCurrDoc.CreateElement("STOPJOURNAL")
-            element.AppendChild(headerElem)
+            commandsElem.AppendChild(headerElem)
 
             ' Connect header
             configFilePath = My.Application.Info.DirectoryPath + "\delheader.OuterXml"
@@ -119,14 +119,14 @@ Module modAlohaDeliveryTicket
                         ' before anything is sent.
                         nodeElem = CType(PrtDocBase.DocumentElement.ChildNodes.Item(jj), XmlElement)
                         errStep = 4
-                        element.AppendChild(gloCurrDoc.ImportNode(nodeElem, True))
+                        commandsElem.AppendChild(gloCurrDoc.ImportNode(nodeElem, True))
                     Next
                 End If
             End If
 
             ' Check detail sits between the header file content and the footer file content,
             ' so the footer file prints after the items and before the totals.
-            processCheckDetail(element, foundHeader, orderNote, CheckoutNote)
+            processCheckDetail(commandsElem, foundHeader, orderNote, CheckoutNote)
 
             ' Connect footer
             configFilePath = My.Application.Info.DirectoryPath + "\delfooter.OuterXml"
@@ -138,22 +138,22 @@ Module modAlohaDeliveryTicket
                         errStep = 3
                         nodeElem = CType(xfooter.DocumentElement.ChildNodes.Item(jj), XmlElement)
                         errStep = 4
-                        element.AppendChild(gloCurrDoc.ImportNode(nodeElem, True))
+                        commandsElem.AppendChild(gloCurrDoc.ImportNode(nodeElem, True))
                     Next
                 End If
             End If
 
             ' The footer ends with the cut, so it has to be the last thing appended to the
             ' command list.
-            createCheckFooter(element)
+            createCheckFooter(commandsElem)
             ' The same document is sent once per entry in the comma-separated list, with only
             ' the PRINTER text changed between sends. For example, "3, 5" sends to printer 3
             ' and then to printer 5.
-            docArray = Split(gloDeliveryTicketPrinterList, ",")
-            For ii = LBound(docArray) To UBound(docArray)
+            printerArray = Split(gloDeliveryTicketPrinterList, ",")
+            For ii = LBound(printerArray) To UBound(printerArray)
                 ' Each entry is trimmed and converted to Integer. An entry that isn't numeric
                 ' raises an error, which jumps to errHandler and skips the remaining printers.
-                prtDestination = Trim(docArray(ii))
+                prtDestination = Trim(printerArray(ii))
                 printerElem.InnerText = prtDestination
                 gloAlohaPrintCmd.PrintStream(gloCurrDoc.OuterXml)
             Next

@@ -37,8 +37,8 @@ Err_Section:
         Dim printNum As Integer
         Dim loopCount As Integer
         Dim printerList As String
-        Dim printMTarray() As String
-        Dim printReg As XmlElement
+        Dim printerArray() As String
+        Dim printRootElem As XmlElement
         Dim printElem As XmlElement
         Dim printerIdStr As String = String.Empty
         On Error GoTo Err_Section
@@ -56,18 +56,18 @@ Err_Section:
         ' Each request gets a new document in gloCurrDoc, which replaces the previous one.
         gloCurrDoc = New XmlDocument
 
-        printReg = gloCurrDoc.CreateElement("PRINT")
-        gloCurrDoc.AppendChild(printReg)
+        printRootElem = gloCurrDoc.CreateElement("PRINT")
+        gloCurrDoc.AppendChild(printRootElem)
 
         commandsElem = gloCurrDoc.CreateElement("COMMANDS")
-        printReg.AppendChild(commandsElem)
+        printRootElem.AppendChild(commandsElem)
 
         currNode = gloCurrDoc.CreateElement("DOCTYPE")
         currNode.InnerText = 2 'checkPaper, kitchenPaper, receiptpaper
-        printReg.AppendChild(currNode)
+        printRootElem.AppendChild(currNode)
 
         printElem = gloCurrDoc.CreateElement("PRINTER") 'used to pick the printer id and to assign
-        printReg.AppendChild(printElem)
+        printRootElem.AppendChild(printElem)
 
         currNode = gloCurrDoc.CreateElement("SETCODEPAGE")
         commandsElem.AppendChild(currNode)
@@ -110,10 +110,10 @@ Err_Section:
         ' the PRINTER text changed. An entry that is blank or not a number fails in CInt and jumps
         ' to the handler, so the printers after it get nothing and False is returned. An empty
         ' list splits into one empty entry and fails the same way.
-        printMTarray = Split(printerList, ",", -1, CompareMethod.Binary)
+        printerArray = Split(printerList, ",", -1, CompareMethod.Binary)
 
-        For loopCount = LBound(printMTarray) To UBound(printMTarray)
-            printNum = CInt(Trim(printMTarray(loopCount)))
+        For loopCount = LBound(printerArray) To UBound(printerArray)
+            printNum = CInt(Trim(printerArray(loopCount)))
             printElem.InnerText = printNum
             gloAlohaPrintCmd.PrintStream(gloCurrDoc.OuterXml)
         Next loopCount
