@@ -500,7 +500,7 @@ Public Class AlohaPOSBridgeProvider
 
         Try
             Dim xdoc As XmlDocument = New XmlDocument()
-            Dim getCheckDetailsEl As XmlElement = Nothing
+            Dim posresponseEl As XmlElement = Nothing
 
             xdoc.LoadXml(requestXml)
             Dim noCheckSpecified As Boolean = False
@@ -518,8 +518,8 @@ Public Class AlohaPOSBridgeProvider
                 If checkId = 0 Then
                     noCheckSpecified = True
                     xdoc.RemoveChild(xdoc.DocumentElement)
-                    getCheckDetailsEl = xdoc.CreateElement("POSRESPONSE")
-                    xdoc.AppendChild(getCheckDetailsEl)
+                    posresponseEl = xdoc.CreateElement("POSRESPONSE")
+                    xdoc.AppendChild(posresponseEl)
                 End If
 
             End If
@@ -529,7 +529,7 @@ Public Class AlohaPOSBridgeProvider
                 For Each id As Integer In aloha.GetQSOpenChecks(feedback)
                     Dim el As XmlElement = xdoc.CreateElement("GETCHECKDETAILS")
                     el.SetAttribute("INTCHECKID", id.ToString)
-                    getCheckDetailsEl.AppendChild(el)
+                    posresponseEl.AppendChild(el)
                 Next
 
                 ' Re-read the list so the loop below walks the generated elements rather than the
@@ -557,19 +557,19 @@ Public Class AlohaPOSBridgeProvider
 
     Private Function alohaAddCheckRequest(ByVal XMLRequest As String, ByVal feedback As IReport) As String
         feedback.ReportDebug(150, "XMLCmdInterface.alohaAddCheckRequest - START", False)
-        Dim loXMLReply As New XmlDocument
+        Dim loXMLRequest As New XmlDocument
         Dim loCheck As clsAlohaCheck
 
         If Me.UnitTestingActive Then
             ' The test path injects the mock and a fixed login instead of starting the real
             ' IberFuncs interface.
             prepareForRequest()
-            Dim loLogger As New clsAlohaLogin
-            loLogger.COMEmployeeID = 100
-            loLogger.COMEmployeeJobCode = 10
-            loLogger.COMEmployeeLoginPassword = "1234"
+            Dim loLogin As New clsAlohaLogin
+            loLogin.COMEmployeeID = 100
+            loLogin.COMEmployeeJobCode = 10
+            loLogin.COMEmployeeLoginPassword = "1234"
 
-            gloInterfaceCredentials.AlohaLogin = loLogger
+            gloInterfaceCredentials.AlohaLogin = loLogin
             gloAlohaCmd = Me.MockIberFuncs
         Else
             pgmInit(feedback)
@@ -583,7 +583,7 @@ Public Class AlohaPOSBridgeProvider
         Err.Clear()
 
         Try
-            loXMLReply.LoadXml(XMLRequest)
+            loXMLRequest.LoadXml(XMLRequest)
         Catch ex As Exception
             ' A load failure is recorded as an ERROR in gloPOSResponse and returned, not thrown.
             ReportException(gloPOSResponse, ex, "Aloha Order Bridge: Failed Loading XML", feedback)
@@ -593,7 +593,7 @@ Public Class AlohaPOSBridgeProvider
         Try
             loCheck = New clsAlohaCheck(feedback)
 
-            loCheck.AddCheckToQS(loXMLReply.DocumentElement, 0, 0, False)
+            loCheck.AddCheckToQS(loXMLRequest.DocumentElement, 0, 0, False)
             ' A clean check logs at debug level 40, a check with only tender errors logs at level
             ' 10, and any system or item error is logged as an error.
             If loCheck.GenErrors = 0 And loCheck.ItemErrors = 0 And loCheck.TenderErrors = 0 Then
@@ -777,16 +777,16 @@ loginError:
         Dim errors As XmlElement = xdoc.SelectSingleNode(String.Format("//{0}", "ERRORS"))
 
         If (errors IsNot Nothing) Then
-            Dim errorsElement As XmlElement
+            Dim errorElement As XmlElement
             Dim currentCountString As String
             Dim currentCount As Integer
 
-            errorsElement = xdoc.CreateElement("ERROR")
+            errorElement = xdoc.CreateElement("ERROR")
             ' The timestamp carries month and day but no year.
             Dim ErrorDateTime = Date.Now.ToString("MM/dd HH:mm:ss")
-            errorsElement.SetAttribute("TEXT", String.Format("{0} {1} (ex:{2})", ErrorDateTime, errorMessage, ex.Message))
-            errorsElement.SetAttribute("ERRORDATETIME", ErrorDateTime)
-            errors.AppendChild(errorsElement)
+            errorElement.SetAttribute("TEXT", String.Format("{0} {1} (ex:{2})", ErrorDateTime, errorMessage, ex.Message))
+            errorElement.SetAttribute("ERRORDATETIME", ErrorDateTime)
+            errors.AppendChild(errorElement)
 
             currentCountString = errors.GetAttribute("COUNT")
             ' COUNT is only incremented when it already holds a number, e.g. "2" becomes "3"; a
