@@ -80,7 +80,7 @@ Module Constants
     Public Const TAG_STOPJOURNAL As String = "STOPJOURNAL"
     Public Const TAG_STYLE As String = "STYLE"
     ''' <summary>
-    ''' Equal to the literal "PARTIAL" that CreateAndSend writes into CUT elements.
+    ''' The text of a CUT element for a partial cut.
     ''' </summary>
     Public Const TEXT_PARTIAL As String = "PARTIAL"
 

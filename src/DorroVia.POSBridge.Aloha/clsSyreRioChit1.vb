@@ -15,7 +15,7 @@ Public Class clsSyreRioChit1
             ' Sentinel that must differ from every FOR value, so the first item always opens a
             ' ticket.
             Dim lastPerson As String = "ANY VALUE THAT WOULD NOT BE A NAME"
-            Dim xeltAddItem As XmlElement, xeltCommand As XmlElement, xeltCommands As XmlElement, xeltItem As XmlElement
+            Dim xeltAddItem As XmlElement, xeltPrint As XmlElement, xeltCommands As XmlElement, xeltItem As XmlElement
             Dim xeltModNode As XmlElement, xeltModTextNode As XmlElement, xeltMsgNode As XmlElement
             Dim xeltStyle As XmlElement, xeltPrinter As XmlElement
             Dim str As String, strPerson As String
@@ -27,22 +27,22 @@ Public Class clsSyreRioChit1
 
             xmldoc = New XmlDocument
             '-- Start making the new UpdateChitsToPrint document
-            xeltCommand = xmldoc.CreateElement(TAG_PRINT)
+            xeltPrint = xmldoc.CreateElement(TAG_PRINT)
             ' PRINT is the root. COMMANDS holds the print steps, while DOCTYPE and PRINTER sit
             ' beside it as siblings.
-            xmldoc.AppendChild(xeltCommand)
+            xmldoc.AppendChild(xeltPrint)
 
             xeltCommands = xmldoc.CreateElement(TAG_COMMANDS)
-            xeltCommand.AppendChild(xeltCommands)
+            xeltPrint.AppendChild(xeltCommands)
 
             xeltItem = xmldoc.CreateElement(TAG_DOCTYPE)
             xeltItem.InnerText = "2"
-            xeltCommand.AppendChild(xeltItem)
+            xeltPrint.AppendChild(xeltItem)
 
             ' Left empty here and filled once per printer in the send loop, so the same document
             ' is reused for every printer.
             xeltPrinter = xmldoc.CreateElement(TAG_PRINTER)
-            xeltCommand.AppendChild(xeltPrinter)
+            xeltPrint.AppendChild(xeltPrinter)
 
             xeltItem = xmldoc.CreateElement(TAG_SETCODEPAGE)
             xeltCommands.AppendChild(xeltItem)
@@ -104,7 +104,7 @@ Public Class clsSyreRioChit1
                         xeltMsgNode.InnerText = "4"
                         xeltCommands.AppendChild(xeltMsgNode)
                         xeltMsgNode = xmldoc.CreateElement(TAG_CUT)
-                        xeltMsgNode.InnerText = "PARTIAL"
+                        xeltMsgNode.InnerText = TEXT_PARTIAL
                         xeltCommands.AppendChild(xeltMsgNode)
                     End If
                     i = i + 1
@@ -242,7 +242,7 @@ Public Class clsSyreRioChit1
             xeltCommands.AppendChild(xeltItem)
 
             xeltItem = xmldoc.CreateElement(TAG_CUT)
-            xeltItem.InnerText = "PARTIAL"
+            xeltItem.InnerText = TEXT_PARTIAL
             xeltCommands.AppendChild(xeltItem)
 
             Dim astr() As String, PrinterNum As Integer
