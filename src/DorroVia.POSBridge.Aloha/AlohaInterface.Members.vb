@@ -442,8 +442,6 @@ Partial Public Class AlohaInterface : Implements IDisposable
         feedback.ReportDebug(25, String.Format("AlohaInterface.GetOpenCheckOnTable(tableNumber={0})",
             internalCheckId), False)
 
-        ' The working list of open checks on the requested table
-        Dim openChecks As New List(Of Integer)
         Dim myTblId As Integer = 0
 
         Try

@@ -862,14 +862,12 @@ ErrorHandler:
     ''' and the patron lines from the global contact fields, so these must be set before the call.
     ''' </summary>
     Public Function PrintPaymentDeclinedMsg(ByVal tenderID As Integer, ByVal cardIDStr As String) As Boolean
-        Dim msgText As String = String.Empty
         On Error GoTo ErrorHandler
         Dim displayTxt As String
         Dim xmlReportElem, xmlCommandsElem As XmlElement
         Dim xdoc As XmlDocument
         Dim PrinterNum As Integer
         Dim i As Integer
-        Dim msgPrintersList As String
         Dim printerArray() As String
         Dim xmlPrinterElem As XmlElement
         Dim xmlCurrElem As XmlElement
@@ -877,7 +875,6 @@ ErrorHandler:
 
         displayTxt = LookupTenderDescription(tenderID) & " *****" & Right(cardIDStr, 4)
 
-        msgPrintersList = gloMsgPrinterList
         xdoc = New XmlDocument()
         xmlReportElem = xdoc.CreateElement("PRINT")
         xdoc.AppendChild(xmlReportElem)
@@ -1000,22 +997,17 @@ ErrorHandler:
     ''' it in the list.
     ''' </summary>
     Public Function PrintUnavailableItemMsg(ByVal itemID As Integer, ByVal itemDesc As String, ByVal itemQty As Integer) As Boolean
-        Dim msgText As String = String.Empty
-        Dim displayTxt As String
         Dim xmlReportElem, xmlCommandsElem As XmlElement
         Dim xdoc As XmlDocument
         Dim PrinterNum As Integer
         Dim i As Integer
-        Dim msgPrintersList As String
         Dim printerArray() As String
         Dim xmlPrinterElem As XmlElement
         Dim xmlCurrElem As XmlElement
         Dim xmlPrintStyleElem As XmlElement
 
-        displayTxt = ""
 
         Try
-            msgPrintersList = gloMsgPrinterList
             xdoc = New XmlDocument()
             xmlReportElem = xdoc.CreateElement("PRINT")
             xdoc.AppendChild(xmlReportElem)
@@ -1144,13 +1136,10 @@ ErrorHandler:
     ''' requested with it.
     ''' </summary>
     Public Function PrintModRequirementFailMsg(ByVal itemDesc As String, ByVal modList As XmlNodeList) As Boolean
-        Dim displayTxt As String
-        Dim command As String = String.Empty
         Dim xmlReportElem, xmlCommandsElem As XmlElement
         Dim xdoc As XmlDocument
         Dim PrinterNum As Integer
         Dim i As Integer
-        Dim msgPrintersList As String
         Dim printerArray() As String
         Dim xmlPrinterElem As XmlElement
         Dim xmlCurrElem As XmlElement
@@ -1161,10 +1150,8 @@ ErrorHandler:
         Dim modCodeNum As Integer
         Dim modItemID As String
         Dim modItemNum As Integer
-        displayTxt = ""
 
         Try
-            msgPrintersList = gloMsgPrinterList
             xdoc = New XmlDocument()
             xmlReportElem = xdoc.CreateElement("PRINT")
             xdoc.AppendChild(xmlReportElem)
@@ -1324,13 +1311,10 @@ ErrorHandler:
         End Try
     End Function
     Public Function PrintModNotAllowedMsg(ByVal itemDesc As String, ByVal modList As XmlNodeList) As Boolean
-        Dim displayTxt As String
-        Dim command As String = String.Empty
         Dim xmlReportElem, xmlCommandsElem As XmlElement
         Dim xdoc As XmlDocument
         Dim PrinterNum As Integer
         Dim i As Integer
-        Dim msgPrintersList As String
         Dim printerArray() As String
         Dim xmlPrinterElem As XmlElement
         Dim xmlCurrElem As XmlElement
@@ -1342,10 +1326,8 @@ ErrorHandler:
         Dim modItemID As String
         Dim modItemNum As Integer
 
-        displayTxt = ""
 
         Try
-            msgPrintersList = gloMsgPrinterList
             xdoc = New XmlDocument()
             xmlReportElem = xdoc.CreateElement("PRINT")
             xdoc.AppendChild(xmlReportElem)

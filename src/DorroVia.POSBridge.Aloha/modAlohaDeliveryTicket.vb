@@ -1018,8 +1018,6 @@ errhandler:
         Dim checkSectionObject As IberObject
         Dim thisCatEnum As IberEnum
         Dim thisCatObject As IberObject
-        Dim thisItemEnum As IberEnum
-        Dim thisItemObject As IberObject
 
         ' The check is looked up by ID, but the name read below comes from the first category
         ' of the first check section in the depot, not from the check itself.
@@ -1058,8 +1056,6 @@ errhandler:
         outchkObject = Nothing
         thisCatEnum = Nothing
         thisCatObject = Nothing
-        thisItemEnum = Nothing
-        thisItemObject = Nothing
         Exit Function
 
 errhandler:
