@@ -1305,7 +1305,7 @@ L0:
     Public Function buildRootElement() As MSXML2.IXMLDOMElement
         Dim retElem As MSXML2.IXMLDOMElement = gloAlohaMenu.createElement("STOREMENU")
         On Error GoTo L0
-        Dim section As String = "BRASATRO"
+        Dim section As String = "IBERTECH"
         Dim key As String = "DOB"
         Dim defaultValue As String = ""
 
@@ -1324,70 +1324,70 @@ L0:
             retElem.setAttribute("LOCATIONID", gloLocationID)
         End If
 
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "UNITNUMBER"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
         If Len(dobStr) > 0 Then
             retElem.setAttribute("UNITNUMBER", dobStr)
         End If
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "UNITNAME"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
         If Len(dobStr) > 0 Then
             retElem.setAttribute("UNITNAME", dobStr)
         End If
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "ADDRESS1"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
         If Len(dobStr) > 0 Then
             retElem.setAttribute("ADDRESS1", dobStr)
         End If
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "ADDRESS2"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
         If Len(dobStr) > 0 Then
             retElem.setAttribute("ADDRESS2", dobStr)
         End If
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "PHONE"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
         If Len(dobStr) > 0 Then
             retElem.setAttribute("PHONE1", dobStr)
         End If
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "PHONE2"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
         If Len(dobStr) > 0 Then
             retElem.setAttribute("PHONE2", dobStr)
         End If
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "GST_BIZNUM"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
         If Len(dobStr) > 0 Then
             retElem.setAttribute("BUSINESSNUM", dobStr)
         End If
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "CITY"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
         If Len(dobStr) > 0 Then
             retElem.setAttribute("CITY", dobStr)
         End If
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "STATE"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
         If Len(dobStr) > 0 Then
             retElem.setAttribute("ST", dobStr)
         End If
-        section = "BRASATRO"
+        section = "IBERTECH"
         key = "POSTAL"
         defaultValue = ""
         dobStr = GetIniValue(section, key, defaultValue)
