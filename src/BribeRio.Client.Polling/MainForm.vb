@@ -128,13 +128,13 @@ Partial Public Class MainForm
   Friend Property Log As SyreRio.Common.Log4Net.ILog = DorroVia.Common.InfrastructureServices.Log4Net.LocalLogger.Get()
 
 
-  Private Sub frmConsole_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+  Private Sub MainForm_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
     If Not m_inStoreServicesFulfillment Is Nothing Then
       m_inStoreServicesFulfillment.StopListening()
     End If
   End Sub
 
-  Private Sub frmConsole_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+  Private Sub MainForm_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
     ReportLog("Starting POSLink Client Version:" & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.Build, True)
     Me.Show()
 
